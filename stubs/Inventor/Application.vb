@@ -1,4 +1,3 @@
-Imports ALTEREL
 Imports System.Runtime.InteropServices
 
 Namespace Global.Inventor
@@ -10,7 +9,6 @@ Namespace Global.Inventor
     <GuidAttribute("70109AA0-63C1-11D2-B78B-0060B0EC020B")>
     <System.Reflection.DefaultMember("Type")>
     <InterfaceTypeAttribute(ComInterfaceType.InterfaceIsIDispatch)>
-    <TypeIdentifier()>
     Public Interface Application
 
         <DispId(0)>
