@@ -186,7 +186,7 @@ Partial Public Class ALTEREL
         DebugMsgBox("ReadUseriniFile Before Group File Handling " & sGroupIniFile, 9)
         WriteErrorLogEntry(sGroupIniFile, "sGroupIniFile", "Start")
         Dim sTrainerIniFile As String
-        sTrainerIniFile = Environment.GetEnvironmentVariable(csCAD44TIni)
+        sTrainerIniFile = System.Environment.GetEnvironmentVariable(csCAD44TIni)
         ' Nothing is turned into "", so the FileExists and EndsWith calls below always get a
         ' string.
         If sTrainerIniFile Is Nothing Then sTrainerIniFile = ""

@@ -11,8 +11,6 @@ Partial Public Class ALTEREL
     '(IV = Inventor; %CompleteGroupPath% = 2D_Symbole->IV-Bibliothek->IV-Hauptprojekt)
     '(HTHCAD44AppDataPath + "Bibliothek\%CompleteGroupPath")  "H:\Bibliothek\IV-Bibliothek\IVHauptprojekt\ALTEREL_Menue\Bibliothek"
 
-    Private Const csGeneralIniFile As String = ".\ALTEREL.ini"
-    Private Const csLocalIniFile As String = ".\Testat.ini"
 
     'Property Wert, der in Datei steht, wenn beim letzten Start des Teilemanagers ein Geometriefehler geprüft wurde
 

@@ -7,12 +7,6 @@ Imports Microsoft.Win32
 
 Partial Public Class ALTEREL
     ''' <summary>
-    ''' Trailing characters that ComponentToUpper steps over before looking up an irregular
-    ''' notation.
-    ''' </summary>
-    Public Const csIgnoreAtEnd As String = "0123456789_"
-
-    ''' <summary>
     ''' Builds the identifier fields in this order: name; entity one; entity two; type with its
     ''' properties, then offset; maximum; minimum; resting;. When the result holds csEntityMissing
     ''' it gets "suppressed;", and when the constraint is unhealthy it gets "invalid;". Suppressed

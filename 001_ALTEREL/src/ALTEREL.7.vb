@@ -437,7 +437,7 @@ Partial Public Class ALTEREL
    ' By default the master file names itself as its local copy. Environment variables in the
    ' configured path are expanded.
    sLocalGeneralIniFile = INI_ReadValue("Intern", "MasterIniFile", psGeneralIniFile, psGeneralIniFile)    'Lokale Kopie der globalen INI-Datei
-   sLocalGeneralIniFile = Environment.ExpandEnvironmentVariables(sLocalGeneralIniFile)
+   sLocalGeneralIniFile = System.Environment.ExpandEnvironmentVariables(sLocalGeneralIniFile)
    If isGeneralIniFiletoCopy(psGeneralIniFile, sLocalGeneralIniFile) Then
      Try
        My.Computer.FileSystem.CopyFile(psGeneralIniFile, sLocalGeneralIniFile, True)
@@ -711,6 +711,7 @@ Partial Public Class ALTEREL
    Dim sServerIniVersionFile As String
    sGeneralINIshort = My.Computer.FileSystem.GetFileInfo(sGeneralIniFile).DirectoryName & "\"
    sServerIniVersionFile = sGeneralINIshort & "CAD44version.ini"
+   iINIVersion = CInt(INI_ReadValue("Intern", "INI-Version", CStr(0), sGeneralIniFile))                 'Version der installierten INI-Datei
 
   '1) Kopie der Versionsinformation der bestehenden INI-Datei auf Server abholen,
    If Not FileDownload("CAD44version-" & sKurs & csINIExtension, sServerIniVersionFile, csCommCAD44INIUpdate, "", "") Then     'retrieve file from update directory of server
@@ -779,6 +780,7 @@ Partial Public Class ALTEREL
  End Function
 
  Public Function DownloadFileFromHomelink(ByVal psFileName As String, ByVal psLocalFileName As String) As Boolean
+   If isEmpty(psFileName) Then Return DownloadChosenFile(psLocalFileName)                     'ohne Dateinamen: Auswahl im DownloadScreen, psLocalFileName ist der Zielordner
    Return FileDownload(psFileName, psLocalFileName, csCommDownloadLink, "", "")
  End Function
 

@@ -34,7 +34,8 @@ Partial Public Class ALTEREL
                 Dim psCommand As String = "mailto:" + sTutoringEMailAdr + "?subject=" + psSubject + "&body=" + psBody
 
                 Try
-                    Process.Start(psCommand)
+                    ' Mono reicht unter Linux keine URL an xdg-open weiter (Process.Start meldet "Datei nicht gefunden"), darum dort direkt.
+                    If System.Environment.OSVersion.Platform = PlatformID.Unix Then Process.Start("xdg-open", ControlChars.Quote & psCommand.Replace("\", "%5C").Replace(ControlChars.Quote, "%22") & ControlChars.Quote) Else Process.Start(psCommand)
                 Catch ex As System.ObjectDisposedException
                     ErrorMessage(boValueReturned, "Das Prozessobjekt wurde bereits verworfen.", "")
                 Catch ex As System.InvalidOperationException
@@ -281,6 +282,7 @@ Partial Public Class ALTEREL
                     ' DownloadFileAsync returns as soon as the transfer starts, so True here means
                     ' only "started"; completion and errors arrive through the UpDownLoader
                     ' events.
+                    UpDownLoader.Credentials = New NetworkCredential(psTutoringEmailSender, psTutoringEmailSenderPwd)
                     UpDownLoader.DownloadFileAsync(New Uri(psAddress + psExternalFile), psLocalFileName)
 
                 Catch

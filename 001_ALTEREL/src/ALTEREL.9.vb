@@ -98,7 +98,7 @@ Partial Public Class ALTEREL
             Next
         End If
         If bWrite Then
-            bWrite = Not INI_ExistsSection("Netzwerpfade-" & sCourseEnvironment, sUserIniFile)
+            bWrite = Not INI_ExistsSection("Netzwerkpfade-" & sCourseEnvironment, sUserIniFile)
         End If
         For iPos = 0 To asNetworkMapping.GetUpperBound(0)
             If isEmpty(asNetworkMapping(iPos, 1)) Then
@@ -109,7 +109,7 @@ Partial Public Class ALTEREL
                     End If
                 End If
             End If
-            If bWrite Then INI_WriteValue("Netzwerpfade-" & sCourseEnvironment, Left(asNetworkMapping(iPos, 0), 1), asNetworkMapping(iPos, 1) & ";" & asNetworkMapping(iPos, 2), sUserIniFile)
+            If bWrite Then INI_WriteValue("Netzwerkpfade-" & sCourseEnvironment, Left(asNetworkMapping(iPos, 0), 1), asNetworkMapping(iPos, 1) & ";" & asNetworkMapping(iPos, 2), sUserIniFile)
         Next
     End Sub
     Public Function GetRelativePath(ByVal psStartFile As String, ByVal psEndFile As String)

@@ -7,9 +7,7 @@ Partial Public Class ALTEREL
     '##############Globals####################################################################
 
     '#### Secuence for the check, wether somewhere is Admin Drive ###############
-    Public Const csAdminModeINIFileName As String = "AdminMode.ini"
 
-    Private Const csAdminCheckFile = "%Drive%\Parameter+Hubwagen.ipt"
 
 
     Private Sub Assembly(ByVal Occurrences As ComponentOccurrences, ByVal Level As Integer)

@@ -3,7 +3,6 @@ Option Explicit On
 Imports System.Runtime.InteropServices.Marshal
 Imports System.Windows.Forms
 Imports Inventor
-Imports System.String
 
 Partial Public Class ALTEREL
     ''' <summary>
@@ -60,7 +59,7 @@ Partial Public Class ALTEREL
             If (isEmpty(sTutorFirstName)) Then
                 MsgBox("No first name for tutor found")
             Else
-                sCompleteHomePath = ALTEREL.sCompleteHomePath & sTutorAuth & sTutorFirstName & "\" 'only valid for multi user
+                sCompleteHomePath = Me.sCompleteHomePath & sTutorAuth & sTutorFirstName & "\" 'only valid for multi user
             End If
         End If
 
@@ -89,7 +88,7 @@ Partial Public Class ALTEREL
         sTipDrawing = INI_ReadValueEnvironment("Umgebung", "TipDrawing", csTipDrawing, psUseINIFIle)
         ' The tip drawing is relative to the ALTEREL home path. Nothing is inserted between the
         ' two, so the home path must end with a separator.
-        sTipDrawing = ALTEREL.sCAD44HomePath & sTipDrawing
+        sTipDrawing = Me.sCAD44HomePath & sTipDrawing
 
         sCAD44DataCollector = INI_ReadValueEnvironment("Umgebung", "CAD44DataCollector", csCAD44DataCollector, psUseINIFIle)
 
@@ -106,34 +105,34 @@ Partial Public Class ALTEREL
 
         ' The admin data path must end with a separator, because the folder name is appended
         ' directly.
-        sFileMailMailPath = ALTEREL.sAdminDataPath & "E-Mails\"
+        sFileMailMailPath = Me.sAdminDataPath & "E-Mails\"
 
-        sInventor = ALTEREL.sInventorBinPath & csInventor
-        sInventorView = ALTEREL.sInventorViewBinPath & csInventorView
+        sInventor = Me.sInventorBinPath & csInventor
+        sInventorView = Me.sInventorViewBinPath & csInventorView
 
         ' The user INI file is derived only when none is set yet, so an earlier assignment wins.
         ' It depends on sCompleteHomePathService from above.
-        If isEmpty(ALTEREL.sUserIniFile) Then
+        If isEmpty(Me.sUserIniFile) Then
             ' Replace changes every dot, so the postfix goes before the extension only when the
             ' name has a single dot. For example "Local.ini" with postfix "_U" gives
             ' "Local_U.ini".
-            ALTEREL.sUserIniFileName = Replace(csLocalIniFileName, ".", ALTEREL.sPostFixUser & ".",,, CompareMethod.Text)
-            ALTEREL.sUserIniFile = ALTEREL.sCompleteHomePathService & ALTEREL.sUserIniFileName
+            Me.sUserIniFileName = Replace(csLocalIniFileName, ".", Me.sPostFixUser & ".",,, CompareMethod.Text)
+            Me.sUserIniFile = Me.sCompleteHomePathService & Me.sUserIniFileName
         End If
         ' Unlike the user INI file, the group INI file name is always rebuilt.
-        ALTEREL.sGroupIniFileName = Replace(csLocalIniFileName, ".", ALTEREL.sPostFixGroup & ".",,, CompareMethod.Text)
-        ALTEREL.sPartnerIniFileName = "Partner" & ALTEREL.sPartner & csINIExtension
+        Me.sGroupIniFileName = Replace(csLocalIniFileName, ".", Me.sPostFixGroup & ".",,, CompareMethod.Text)
+        Me.sPartnerIniFileName = "Partner" & Me.sPartner & csINIExtension
         ' The group path is built from the root and sCourseEnvironment. The group service path,
         ' the group and partner INI files and the transfer path below all depend on it.
-        ALTEREL.sCompleteGroupPath = ALTEREL.GetGroupDirectory(sGroupPathRoot, sCourseEnvironment)
-        WriteErrorLogEntry(ALTEREL.sCompleteGroupPath, "sCompleteGroupPath", "Start")
-        ALTEREL.sCompleteGroupPathService = ALTEREL.sCompleteGroupPath & sDirService & ALTEREL.sPostFixGroup & "\"
-        ALTEREL.sGroupIniFile = ALTEREL.sCompleteGroupPathService & ALTEREL.sGroupIniFileName
-        ALTEREL.sPartnerIniFile = ALTEREL.sCompleteGroupPathService & ALTEREL.sPartnerIniFileName
-        ALTEREL.sCompleteGroupPathTransfer = ALTEREL.sCompleteGroupPath & csDirTransfer
-        DebugMsgBox("New GroupINIFile " & ALTEREL.sGroupIniFile, 9)
+        Me.sCompleteGroupPath = Me.GetGroupDirectory(sGroupPathRoot, sCourseEnvironment)
+        WriteErrorLogEntry(Me.sCompleteGroupPath, "sCompleteGroupPath", "Start")
+        Me.sCompleteGroupPathService = Me.sCompleteGroupPath & sDirService & Me.sPostFixGroup & "\"
+        Me.sGroupIniFile = Me.sCompleteGroupPathService & Me.sGroupIniFileName
+        Me.sPartnerIniFile = Me.sCompleteGroupPathService & Me.sPartnerIniFileName
+        Me.sCompleteGroupPathTransfer = Me.sCompleteGroupPath & csDirTransfer
+        DebugMsgBox("New GroupINIFile " & Me.sGroupIniFile, 9)
 
-        ALTEREL.sResultsIniFile = ALTEREL.sTutoringDataPath & csResultsIniFileName
+        Me.sResultsIniFile = Me.sTutoringDataPath & csResultsIniFileName
         sParticipantIniFile = sTutoringDataPath & csParticipantIniFileName
 
 

@@ -12,8 +12,8 @@ Partial Public Class StandardAddInServer
 
     Private Function AddDesignParameterTested(ByVal psInput As String) As String
         ' Without a test value the text is returned unchanged.
-        If isNotEmpty(sDesignParameterTestValue) Then
-            psInput = psInput & vbNewLine & vbNewLine & GetText("Tested_Design_Parameter_Value", "Es wurde " & sDesignParameter & " = " & GetValueDesignParameter() & " (" & sDesignParameterTestValue & ") getestet.", sDesignParameter, GetValueDesignParameter(), sDesignParameterTestValue)
+        If cad44instance.isNotEmpty(cad44instance.sDesignParameterTestValue) Then
+            psInput = psInput & vbNewLine & vbNewLine & cad44instance.GetText("Tested_Design_Parameter_Value", "Es wurde " & cad44instance.sDesignParameter & " = " & GetValueDesignParameter() & " (" & cad44instance.sDesignParameterTestValue & ") getestet.", cad44instance.sDesignParameter, GetValueDesignParameter(), cad44instance.sDesignParameterTestValue)
         End If
         AddDesignParameterTested = psInput
     End Function
@@ -32,7 +32,7 @@ Partial Public Class StandardAddInServer
         ' Für UNC-Files
         If lsFile.StartsWith(GetWorkSpacePathUNC().ToLower) Then lsFile = lsFile.Replace(GetWorkSpacePathUNC().ToLower, "")
         ' When nothing was removed, the path is returned unchanged.
-        If areEqual(lsFile, psFile.ToLower) Then
+        If cad44instance.areEqual(lsFile, psFile.ToLower) Then
             DeleteWorkSpacePath = psFile
         Else
             ' Keeps the original casing by taking as many trailing characters of psFile as remain

@@ -7,8 +7,8 @@ Partial Public Class StandardAddInServer
     Implements Inventor.ApplicationAddInServer
 
 #Region "AssemblyFunctions"
-    Private WithEvents m_CAD44buttonCheckAll, m_CAD44buttonCheckConstraints, m_CAD44buttonWriteConstraints, m_CAD44buttonListConstraints, m_CAD44buttonRequiredConstraints As ButtonDefinition
-    Private WithEvents m_CAD44buttonCheckConstElems, m_CAD44buttonWriteConstElems, m_CAD44buttonCheckFolders, m_CAD44buttonCheckComponents, m_CAD44buttonWriteComponents As ButtonDefinition
+    Private WithEvents m_CAD44buttonCheckAll As ButtonDefinition
+    Private WithEvents m_CAD44buttonCheckConstElems As ButtonDefinition
 #End Region
 
 
@@ -16,29 +16,29 @@ Partial Public Class StandardAddInServer
 #End Region
 
 #Region "DrawingFunctions"
-    Private WithEvents m_CAD44buttonConvertFiles, m_CAD44buttonHelp As ButtonDefinition
+    Private WithEvents m_CAD44buttonConvertFiles As ButtonDefinition
 #End Region
 
     Private Function isTemplateWithElements(ByRef DocumentObject As _Document) As Boolean
-        sDebugPlace = "isTemplateWithElements"
+        cad44instance.sDebugPlace = "isTemplateWithElements"
 
         Dim oDesignTrackingProperties As PropertySet = DocumentObject.PropertySets("Design Tracking Properties")
-        Dim sBrowserName As String = GetText("Model", "Modell", "", "", "")
+        Dim sBrowserName As String = cad44instance.GetText("Model", "Modell", "", "", "")
 
         Dim iMaxCount, iMaxBrowserNodes As Integer
         Dim sFolder2Check As String = ""
-        sDebugPlace = "isTemplateWithElements 1"
+        cad44instance.sDebugPlace = "isTemplateWithElements 1"
         ' Only the active document is inspected. A document loaded in the background always counts
         ' as having no extra elements.
         If m_inventorApplication.ActiveDocument.FullFileName <> DocumentObject.FullFileName Then
-            sDebugPlace = "isTemplateWithElements 1 Return"
+            cad44instance.sDebugPlace = "isTemplateWithElements 1 Return"
             Return False
         End If
-        sDebugPlace = "isTemplateWithElements 2"
+        cad44instance.sDebugPlace = "isTemplateWithElements 2"
         Select Case m_inventorApplication.ActiveDocument.DocumentType
 
             Case DocumentTypeEnum.kPartDocumentObject
-                sDebugPlace = "isTemplateWithElements 3"
+                cad44instance.sDebugPlace = "isTemplateWithElements 3"
                 Select Case m_inventorApplication.ActiveDocument.DocumentSubType.DocumentSubTypeID
 
                     ' Each known subtype sets the expected number of top nodes and, optionally, a
@@ -50,15 +50,15 @@ Partial Public Class StandardAddInServer
                     Case "{9C464203-9BAE-11D3-8BAD-0060B0CE6BB4}"
                         iMaxCount = 1
                         iMaxBrowserNodes = 6
-                        sFolder2Check = GetText("Folded_Model", "Gefaltetes Modell", "", "", "")
+                        sFolder2Check = cad44instance.GetText("Folded_Model", "Gefaltetes Modell", "", "", "")
                     Case Else
                         Return False
                 End Select
             Case DocumentTypeEnum.kAssemblyDocumentObject
-                sDebugPlace = "isTemplateWithElements 5"
+                cad44instance.sDebugPlace = "isTemplateWithElements 5"
                 'To find a Templatefolder in the assembly Enviroment would only make sance if there is another template than an empty Assembly
-                sDebugPlace = "isTemplateWithElements 6"
-                sDebugPlace = "isTemplateWithElements 7"
+                cad44instance.sDebugPlace = "isTemplateWithElements 6"
+                cad44instance.sDebugPlace = "isTemplateWithElements 7"
                 iMaxCount = 6
                 iMaxBrowserNodes = 0
                 sFolder2Check = ""
@@ -79,7 +79,7 @@ Partial Public Class StandardAddInServer
         Dim iBrowserPanes As Integer = m_inventorApplication.ActiveDocument.BrowserPanes.Count
 
         For iBroPane As Integer = 1 To iBrowserPanes
-            If areEqual(m_inventorApplication.ActiveDocument.BrowserPanes(iBroPane).Name, sBrowserName) Then
+            If cad44instance.areEqual(m_inventorApplication.ActiveDocument.BrowserPanes(iBroPane).Name, sBrowserName) Then
                 ' A differing top node count means the template is not empty.
                 If Not (m_inventorApplication.ActiveDocument.BrowserPanes(iBroPane).TopNode.BrowserNodes.Count = iMaxCount) Then
                     Return True
@@ -89,7 +89,7 @@ Partial Public Class StandardAddInServer
                         Return False
                     End If
                     For Each oBNode As BrowserNode In m_inventorApplication.ActiveDocument.BrowserPanes(iBroPane).TopNode.BrowserNodes
-                        If areEqual(oBNode.BrowserNodeDefinition.Label, sFolder2Check) Then
+                        If cad44instance.areEqual(oBNode.BrowserNodeDefinition.Label, sFolder2Check) Then
                             If oBNode.BrowserNodes.Count = iMaxBrowserNodes Then
                                 Return False
                             Else
@@ -111,7 +111,7 @@ Partial Public Class StandardAddInServer
                          Optional ByVal pbQuit As Boolean = False)
         ' Only codes 1, 4, 5 and 6 add the notice that the error cannot be ignored. The default 0
         ' and the code 2 close the document without it.
-        If piOptional = 1 Or piOptional = 4 Or piOptional = 5 Or piOptional = 6 Then CAD44MessageBox(GetText("Last_Checked_Forced", "Der vorangegangene Fehler kann nicht ignoriert werden", "", "", ""), 0, 0, "center", "center", 0, 0, "center", 0, "", "", "", -1, "")
+        If piOptional = 1 Or piOptional = 4 Or piOptional = 5 Or piOptional = 6 Then cad44instance.CAD44MessageBox(cad44instance.GetText("Last_Checked_Forced", "Der vorangegangene Fehler kann nicht ignoriert werden", "", "", ""), 0, 0, "center", "center", 0, 0, "center", 0, "", "", "", -1, "")
         StopThis(pDocumentObject, pbQuit)
     End Sub
 
@@ -128,25 +128,25 @@ Partial Public Class StandardAddInServer
 
         Dim oPropertySet As PropertySet
 
-        sDebugPlace = "CheckProjectSettingsOK sub"
+        cad44instance.sDebugPlace = "CheckProjectSettingsOK sub"
 
         ' Content Center library parts skip every template check.
         For Each oPropertySet In oPropertySets
-            If areEqual(oPropertySet.Name, "Content Library Component Properties") Then Return True
+            If cad44instance.areEqual(oPropertySet.Name, "Content Library Component Properties") Then Return True
         Next
 
-        Dim oCAD44PropertySet As PropertySet = DocumentObject.PropertySets(sCAD44PropertySet)
+        Dim oCAD44PropertySet As PropertySet = DocumentObject.PropertySets(cad44instance.sCAD44PropertySet)
         Dim Test As String = oCAD44PropertySet("Startzahl").Value
 
         ' "-1" marks a document that still needs the empty template check. Any other value resets
         ' the counter and the ID below.
-        If areEqual(oCAD44PropertySet("Startzahl").Value, "-1") Then
-            sDebugPlace = "StartValue <> -2 "
-            If bCheckEmptyTemplates Then
+        If cad44instance.areEqual(oCAD44PropertySet("Startzahl").Value, "-1") Then
+            cad44instance.sDebugPlace = "StartValue <> -2 "
+            If cad44instance.bCheckEmptyTemplates Then
                 If Not isException(DocumentObject.FullFileName, "ET") Then
                     If isTemplateWithElements(DocumentObject) Then
-                        CAD44MessageBox(GetText("Wrong_Template", "Es wurde eine falsche Norm verwendet.", "", "", ""), 0, 0, "center", "center", 0, 0, "center", 0, "", "", "", -1, "")
-                        If bForceEmptyTemplates Then
+                        cad44instance.CAD44MessageBox(cad44instance.GetText("Wrong_Template", "Es wurde eine falsche Norm verwendet.", "", "", ""), 0, 0, "center", "center", 0, 0, "center", 0, "", "", "", -1, "")
+                        If cad44instance.bForceEmptyTemplates Then
                             StopThis(DocumentObject)
                             Return False
                         End If
@@ -163,20 +163,20 @@ Partial Public Class StandardAddInServer
             oCAD44PropertySet("CAD44ID").Value = "default"
         End If
 
-        If bCheckTemplatesPath And Not isCAD44AdminProject(GetActualProject) Then
-            If iActiveProjectIndex > -1 Then
+        If cad44instance.bCheckTemplatesPath And Not cad44instance.isCAD44AdminProject(GetActualProject) Then
+            If cad44instance.iActiveProjectIndex > -1 Then
                 Dim bTemp As Boolean = True
                 ' An empty column 6 means the project must keep the default templates path.
                 ' Otherwise the templates path must match it, ignoring case.
-                If isEmpty(asProjects(iActiveProjectIndex, 6)) Then
+                If cad44instance.isEmpty(cad44instance.asProjects(cad44instance.iActiveProjectIndex, 6)) Then
                     If m_inventorApplication.DesignProjectManager.ActiveDesignProject.TemplatesPathOverridden Then bTemp = False
                 Else
-                    If areNotEqual(asProjects(iActiveProjectIndex, 6).ToLower, m_inventorApplication.DesignProjectManager.ActiveDesignProject.TemplatesPath.ToLower) Then bTemp = False
+                    If cad44instance.areNotEqual(cad44instance.asProjects(cad44instance.iActiveProjectIndex, 6).ToLower, m_inventorApplication.DesignProjectManager.ActiveDesignProject.TemplatesPath.ToLower) Then bTemp = False
                 End If
 
                 If bTemp = False Then
-                    CAD44MessageBox(GetText("Wrong_Template_Path", "Der Pfad zu den Vorlagen wurde im Projekt nicht richtig eingestellt.", "", "", ""), 0, 0, "center", "center", 0, 0, "center", 0, "", "", "", -1, "")
-                    If bForceTemplatesPath Then
+                    cad44instance.CAD44MessageBox(cad44instance.GetText("Wrong_Template_Path", "Der Pfad zu den Vorlagen wurde im Projekt nicht richtig eingestellt.", "", "", ""), 0, 0, "center", "center", 0, 0, "center", 0, "", "", "", -1, "")
+                    If cad44instance.bForceTemplatesPath Then
                         StopThis(DocumentObject)
                         Return False
                     End If
@@ -184,15 +184,15 @@ Partial Public Class StandardAddInServer
             End If
         End If
 
-        sDebugPlace = "bCheckTemplates"
-        If bCheckTemplates Then
+        cad44instance.sDebugPlace = "bCheckTemplates"
+        If cad44instance.bCheckTemplates Then
             Dim iTIndex As Integer
             Dim sTemplate As String = ""
             Try
                 sTemplate = oCAD44PropertySet("Vorlagenname").Value.ToLower
                 ' Array.IndexOf compares exactly, so the entries in asTemplates must be lowercase
                 ' to match the lowercased name.
-                iTIndex = Array.IndexOf(asTemplates, sTemplate)
+                iTIndex = Array.IndexOf(cad44instance.asTemplates, sTemplate)
             Catch ex As Exception
                 ' -2 means the name could not be read. -1 means the name was read but is not
                 ' listed. Both count as a wrong template.
@@ -201,26 +201,26 @@ Partial Public Class StandardAddInServer
             If iTIndex < 0 Then
                 ' Templates are not checked while the AliasWireCmd command is active or for
                 ' Content Center files.
-                If areNotEqual(m_inventorApplication.CommandManager.ActiveCommand, "AliasWireCmd") And Not (isContentCenterFile(DocumentObject)) Then
+                If cad44instance.areNotEqual(m_inventorApplication.CommandManager.ActiveCommand, "AliasWireCmd") And Not (isContentCenterFile(DocumentObject)) Then
                     ' This branch handles a document that is not the active one, for example a
                     ' referenced file. Exceptions are looked up as "WT" for the document and "WTO"
                     ' for the active document.
                     If m_inventorApplication.ActiveDocument.FullFileName <> DocumentObject.FullFileName Then
                         If Not (isException(DocumentObject.FullFileName, "WT") Or isException(m_inventorApplication.ActiveDocument.FullFileName, "WTO")) Then
 
-                            If isEmpty(sTemplate) Then
+                            If cad44instance.isEmpty(sTemplate) Then
                                 If iTIndex = -2 Then
-                                    CAD44MessageBox(GetText("Wrong_Template_Error", "Fehler beim Erkennen der verwendeten Vorlage. Bitte informieren Sie den Betreuer.", "", "", ""), 0, 0, "center", "center", 0, 0, "center", 0, "", "", "", -1, "")
+                                    cad44instance.CAD44MessageBox(cad44instance.GetText("Wrong_Template_Error", "Fehler beim Erkennen der verwendeten Vorlage. Bitte informieren Sie den Betreuer.", "", "", ""), 0, 0, "center", "center", 0, 0, "center", 0, "", "", "", -1, "")
                                 Else
-                                    CAD44MessageBox(GetText("Wrong_Template_WithFile_Empty", "Die Kennung der Vorlage fehlt. Bitte erstellen Sie die Vorlage erneut und wiederholen diesen Schritt.", "", "", ""), 0, 0, "center", "center", 0, 0, "center", 0, "", "", "", -1, "")
+                                    cad44instance.CAD44MessageBox(cad44instance.GetText("Wrong_Template_WithFile_Empty", "Die Kennung der Vorlage fehlt. Bitte erstellen Sie die Vorlage erneut und wiederholen diesen Schritt.", "", "", ""), 0, 0, "center", "center", 0, 0, "center", 0, "", "", "", -1, "")
                                 End If
                             Else
-                                CAD44MessageBox(GetText("Wrong_Template_WithFile",
+                                cad44instance.CAD44MessageBox(cad44instance.GetText("Wrong_Template_WithFile",
                                                         "Es wurde vergessen für " & DocumentObject.FullFileName & " die Vorlage entsprechend ALTEREL auszuwählen. Stattdessen wurde die die Vorlage " & sTemplate & " ausgewählt. Bitte diesen Schritt wiederholen.",
                                                         DocumentObject.FullFileName, sTemplate, ""),
                                                         0, 0, "center", "center", 0, 0, "center", 0, "", "", "", -1, "")
                             End If
-                            If bForceTemplates Then
+                            If cad44instance.bForceTemplates Then
                                 StopThis(DocumentObject)
                                 Return False
                             End If
@@ -228,22 +228,22 @@ Partial Public Class StandardAddInServer
                         End If
                     Else
                         If Not isException(m_inventorApplication.ActiveDocument.FullFileName, "WT") Then
-                            If isEmpty(sTemplate) Then
+                            If cad44instance.isEmpty(sTemplate) Then
                                 If iTIndex = -2 Then
-                                    CAD44MessageBox(GetText("Wrong_Template_WithOutFile_Error", "Fehler beim Erkennen der verwendeten Vorlage. Bitte informieren Sie den Betreuer.", "", "", ""), 0, 0, "center", "center", 0, 0, "center", 0, "", "", "", -1, "")
+                                    cad44instance.CAD44MessageBox(cad44instance.GetText("Wrong_Template_WithOutFile_Error", "Fehler beim Erkennen der verwendeten Vorlage. Bitte informieren Sie den Betreuer.", "", "", ""), 0, 0, "center", "center", 0, 0, "center", 0, "", "", "", -1, "")
                                 Else
-                                    CAD44MessageBox(GetText("Wrong_Template_WithOutFile_Empty", "Die Kennung der Vorlage fehlt. Bitte erstellen Sie die Vorlage erneut.", "", "", ""), 0, 0, "center", "center", 0, 0, "center", 0, "", "", "", -1, "")
+                                    cad44instance.CAD44MessageBox(cad44instance.GetText("Wrong_Template_WithOutFile_Empty", "Die Kennung der Vorlage fehlt. Bitte erstellen Sie die Vorlage erneut.", "", "", ""), 0, 0, "center", "center", 0, 0, "center", 0, "", "", "", -1, "")
                                     ' Only here does a missing template ID close the file, and it
                                     ' passes code 1 so the "cannot be ignored" notice is shown.
-                                    If bForceAuthorIDDefault Then
+                                    If cad44instance.bForceAuthorIDDefault Then
                                         StopThisAfterMsgbox(DocumentObject, 1)
                                         Return False
                                     End If
                                 End If
                             Else
-                                CAD44MessageBox(GetText("Wrong_Template_WithOutFile", "Es wurde die Vorlage " & sTemplate & " entgegen der ALTEREL-Vorgabe ausgewählt. Bitte Datei schließen und diesen Schritt wiederholen.", sTemplate, "", ""), 0, 0, "center", "center", 0, 0, "center", 0, "", "", "", -1, "")
+                                cad44instance.CAD44MessageBox(cad44instance.GetText("Wrong_Template_WithOutFile", "Es wurde die Vorlage " & sTemplate & " entgegen der ALTEREL-Vorgabe ausgewählt. Bitte Datei schließen und diesen Schritt wiederholen.", sTemplate, "", ""), 0, 0, "center", "center", 0, 0, "center", 0, "", "", "", -1, "")
                             End If
-                            If bForceTemplates Then
+                            If cad44instance.bForceTemplates Then
                                 StopThis(DocumentObject)
                                 Return False
                             End If
@@ -262,12 +262,12 @@ Partial Public Class StandardAddInServer
         Dim iCounter, iTest As Integer
         Dim sTemp1, sTemp2 As String
         'Ist das Projekt das Admin-Projekt, dann keine weiteren Prüfungen
-        If isCAD44AdminProject(sActualProject) Then Return True
+        If cad44instance.isCAD44AdminProject(sActualProject) Then Return True
 
         sApplicationOptionPath = GetWorkSpacePath()
 
         'Die Prüfungen müssen nicht mehr durchgeführt werden, solange nicht weitergearbeitet wird.
-        If areEqual(sLastProject, sActualProject) Then
+        If cad44instance.areEqual(sLastProject, sActualProject) Then
             ' Cache: the same project is checked again only while a previous run left a check
             ' failing.
             If bActualProjectOK And bExtendedProjectChecksPassed Then
@@ -277,7 +277,7 @@ Partial Public Class StandardAddInServer
             ' On a project change, the design parameters are reloaded and the extended checks are
             ' forced to run again.
             sLastProject = sActualProject
-            GetDesignParameterValues(sActualProject)
+            cad44instance.GetDesignParameterValues(sActualProject)
             bExtendedProjectChecksPassed = False
         End If
 
@@ -285,18 +285,18 @@ Partial Public Class StandardAddInServer
         ' skipping later runs.
         bActualProjectOK = True
 
-        If bCheckInventorUser Then
-            If Not areEqual(sFirstName.ToLower, m_inventorApplication.UserName.ToLower) Then
+        If cad44instance.bCheckInventorUser Then
+            If Not cad44instance.areEqual(cad44instance.sFirstName.ToLower, m_inventorApplication.UserName.ToLower) Then
                 ' The project is marked as failing even on releases where no message is shown
                 ' below, so the checks repeat on every call without a visible warning.
                 bActualProjectOK = False
-                If sInventorRelease < "2020" Then
-                    iTest = CAD44MessageBox(GetText("Wrong_Inventor_User",
+                If cad44instance.sInventorRelease < "2020" Then
+                    iTest = cad44instance.CAD44MessageBox(cad44instance.GetText("Wrong_Inventor_User",
                                              "Der Benutzername " & m_inventorApplication.UserName & " in den Anwendungsoptionen ist falsch.",
                                             m_inventorApplication.UserName, "", ""), 0, 0, "center", "center", 0, 0, "block", 1, "", "", "", -1, "")
                     ' A return value of 2 from the message box also closes the document, even when
                     ' the check is not forced.
-                    If bForceInventorUser Or iTest = 2 Then
+                    If cad44instance.bForceInventorUser Or iTest = 2 Then
                         StopThisAfterMsgbox(DocumentObject, iTest)
                         Return False
                     End If
@@ -304,36 +304,36 @@ Partial Public Class StandardAddInServer
             End If
         End If
 
-        If isNotCAD44Project(sActualProject) Then
+        If cad44instance.isNotCAD44Project(sActualProject) Then
             bActualProjectOK = False
-            iTest = CAD44MessageBox(GetText("Choose_Right_Project",
+            iTest = cad44instance.CAD44MessageBox(cad44instance.GetText("Choose_Right_Project",
                                      "Der Projektname " & GetActualProject() & " ist in ALTEREL nicht vorgesehen",
                                      GetActualProject(), "", ""), 0, 0, "center", "center", 0, 0, "block", 1, "", "", "", -1, "")
-            If bForceProject Or iTest = 2 Then
+            If cad44instance.bForceProject Or iTest = 2 Then
                 StopThisAfterMsgbox(DocumentObject, iTest)
                 Return False
             End If
         Else
             If Not isCAD44ProjectPath() Then
                 bActualProjectOK = False
-                iTest = CAD44MessageBox(GetText("Choose_Right_Project_Path",
+                iTest = cad44instance.CAD44MessageBox(cad44instance.GetText("Choose_Right_Project_Path",
                                  "Der Projektpfad  " & GetWorkSpacePath() & " ist für " & GetActualProject() & " in ALTEREL nicht vorgesehen",
                                  GetWorkSpacePath(), GetActualProject(), ""), 0, 0, "center", "center", 0, 0, "block", 1, "", "", "", -1, "")
-                If bForceProjectPath Or iTest = 2 Then
+                If cad44instance.bForceProjectPath Or iTest = 2 Then
                     StopThisAfterMsgbox(DocumentObject, iTest)
                     Return False
                 End If
             End If
         End If
 
-        If bCheckOldversions Then
+        If cad44instance.bCheckOldversions Then
             Try
                 ' Any value other than -1 is reported. If the property cannot be read, the empty
                 ' Catch skips this check.
                 If Not m_inventorApplication.DesignProjectManager.ActiveDesignProject.OldVersionsToKeep = -1 Then
                     bActualProjectOK = False
-                    iTest = CAD44MessageBox(GetText("Not_All_Oldversions", "Es werden nicht alle alten Versionen behalten.", "", "", ""), 0, 0, "center", "center", 0, 0, "block", 1, "", "", "", -1, "")
-                    If bForceOldversions Or iTest = 2 Then
+                    iTest = cad44instance.CAD44MessageBox(cad44instance.GetText("Not_All_Oldversions", "Es werden nicht alle alten Versionen behalten.", "", "", ""), 0, 0, "center", "center", 0, 0, "block", 1, "", "", "", -1, "")
+                    If cad44instance.bForceOldversions Or iTest = 2 Then
                         StopThisAfterMsgbox(DocumentObject, iTest)
                         Return False
                     End If
@@ -342,12 +342,12 @@ Partial Public Class StandardAddInServer
             End Try
         End If
 
-        If bCheckStyles Then
+        If cad44instance.bCheckStyles Then
             Try
                 If m_inventorApplication.DesignProjectManager.ActiveDesignProject.StylesLibraryAccess = StylesLibraryAccessEnum.kReadOnlyStylesLibraryAccess Then
                     bActualProjectOK = False
-                    iTest = CAD44MessageBox(GetText("Style_Library_Not_Writable", "Einstellung der Verwendung der Stilbibliothek steht auf 'Schreibgeschützt'", "", "", ""), 0, 0, "center", "center", 0, 0, "block", 1, "", "", "", -1, "")
-                    If bForceStyles Or iTest = 2 Then
+                    iTest = cad44instance.CAD44MessageBox(cad44instance.GetText("Style_Library_Not_Writable", "Einstellung der Verwendung der Stilbibliothek steht auf 'Schreibgeschützt'", "", "", ""), 0, 0, "center", "center", 0, 0, "block", 1, "", "", "", -1, "")
+                    If cad44instance.bForceStyles Or iTest = 2 Then
                         StopThisAfterMsgbox(DocumentObject, iTest)
                         Return False
                     End If
@@ -355,9 +355,9 @@ Partial Public Class StandardAddInServer
             Catch
             End Try
 
-            If iActiveProjectIndex > -1 Then
-                sTemp1 = asProjects(iActiveProjectIndex, 4).ToLower
-                If areNotEqual(sTemp1, "None".ToLower) Then
+            If cad44instance.iActiveProjectIndex > -1 Then
+                sTemp1 = cad44instance.asProjects(cad44instance.iActiveProjectIndex, 4).ToLower
+                If cad44instance.areNotEqual(sTemp1, "None".ToLower) Then
                     Try
                         ' Despite its name, this stays True only when no appearance library of the
                         ' project matches. The first match clears it.
@@ -366,13 +366,13 @@ Partial Public Class StandardAddInServer
                             ' The expected file is column 6 followed by column 4 of the project
                             ' table, compared in lowercase. For example, "c:\vorlagen\" and
                             ' "lib.adsklib" give "c:\vorlagen\lib.adsklib".
-                            If areEqual(m_inventorApplication.DesignProjectManager.ActiveDesignProject.AppearanceLibraries(iCounter).LibraryFilename.ToLower, asProjects(iActiveProjectIndex, 6).ToLower & sTemp1.ToLower) Then
+                            If cad44instance.areEqual(m_inventorApplication.DesignProjectManager.ActiveDesignProject.AppearanceLibraries(iCounter).LibraryFilename.ToLower, cad44instance.asProjects(cad44instance.iActiveProjectIndex, 6).ToLower & sTemp1.ToLower) Then
                                 bEntryFound = False
-                                If Not areEqual(m_inventorApplication.DesignProjectManager.ActiveDesignProject.ActiveAppearanceLibrary.LibraryFilename.ToLower, asProjects(iActiveProjectIndex, 6).ToLower & sTemp1.ToLower) Then
+                                If Not cad44instance.areEqual(m_inventorApplication.DesignProjectManager.ActiveDesignProject.ActiveAppearanceLibrary.LibraryFilename.ToLower, cad44instance.asProjects(cad44instance.iActiveProjectIndex, 6).ToLower & sTemp1.ToLower) Then
                                     bActualProjectOK = False
-                                    iTest = CAD44MessageBox(GetText("Style_Library_Not_Active_IV",
+                                    iTest = cad44instance.CAD44MessageBox(cad44instance.GetText("Style_Library_Not_Active_IV",
                                                    "Die Darstellungsbibliothek " & sTemp1 & " ist nicht aktiv", sTemp1, "", ""), 0, 0, "center", "center", 0, 0, "block", 1, "", "", "", -1, "")
-                                    If bForceStyles Or iTest = 2 Then
+                                    If cad44instance.bForceStyles Or iTest = 2 Then
                                         StopThisAfterMsgbox(DocumentObject, iTest)
                                         Return False
                                     End If
@@ -382,9 +382,9 @@ Partial Public Class StandardAddInServer
                         Next
                         If bEntryFound Then
                             bActualProjectOK = False
-                            iTest = CAD44MessageBox(GetText("Style_Library_Not_Found_IV",
+                            iTest = cad44instance.CAD44MessageBox(cad44instance.GetText("Style_Library_Not_Found_IV",
                                            "Die Darstellungsbibliothek " & sTemp1 & " wurde für das Projekt nicht eingetragen.", sTemp1, "", ""), 0, 0, "center", "center", 0, 0, "block", 1, "", "", "", -1, "")
-                            If bForceStyles Or iTest = 2 Then
+                            If cad44instance.bForceStyles Or iTest = 2 Then
                                 StopThisAfterMsgbox(DocumentObject, iTest)
                                 Return False
                             End If
@@ -395,13 +395,13 @@ Partial Public Class StandardAddInServer
             End If
         End If
 
-        If bCheckTemplatesPath Then
+        If cad44instance.bCheckTemplatesPath Then
             Dim bTemp As Boolean = True
-            If isEmpty(asProjects(iActiveProjectIndex, 6)) Then
+            If cad44instance.isEmpty(cad44instance.asProjects(cad44instance.iActiveProjectIndex, 6)) Then
                 If m_inventorApplication.DesignProjectManager.ActiveDesignProject.TemplatesPathOverridden Then bTemp = False
             Else
-                If iActiveProjectIndex > -1 Then
-                    If areNotEqual(asProjects(iActiveProjectIndex, 6).ToLower, m_inventorApplication.DesignProjectManager.ActiveDesignProject.TemplatesPath.ToLower) Then
+                If cad44instance.iActiveProjectIndex > -1 Then
+                    If cad44instance.areNotEqual(cad44instance.asProjects(cad44instance.iActiveProjectIndex, 6).ToLower, m_inventorApplication.DesignProjectManager.ActiveDesignProject.TemplatesPath.ToLower) Then
                         bActualProjectOK = False
                         bTemp = False
                     End If
@@ -409,8 +409,8 @@ Partial Public Class StandardAddInServer
             End If
 
             If bTemp = False Then
-                CAD44MessageBox(GetText("Wrong_Template_Path", "Der Pfad zu den Vorlagen wurde im Projekt nicht richtig eingestellt.", "", "", ""), 0, 0, "center", "center", 0, 0, "center", 0, "", "", "", -1, "")
-                If bForceTemplatesPath Then
+                cad44instance.CAD44MessageBox(cad44instance.GetText("Wrong_Template_Path", "Der Pfad zu den Vorlagen wurde im Projekt nicht richtig eingestellt.", "", "", ""), 0, 0, "center", "center", 0, 0, "center", 0, "", "", "", -1, "")
+                If cad44instance.bForceTemplatesPath Then
                     StopThis(DocumentObject)
                     Return False
                 End If
@@ -421,12 +421,12 @@ Partial Public Class StandardAddInServer
         ' partner and group files below are written only on a run that performs the extended
         ' checks.
         If bExtendedProjectChecksPassed Then Return True
-        sProjectWorkSpacePath = GetProjectWorkGroupPaths(sActualProject)
+        sProjectWorkSpacePath = cad44instance.GetProjectWorkGroupPaths(sActualProject)
         ' Set to True before the checks. Any failing check clears it, so the checks run again on
         ' the next call. It also stays True when the entry list is empty or its first file is
         ' missing, so those checks are not retried until the project changes.
         bExtendedProjectChecksPassed = True
-        If isNotEmpty(sProjectWorkSpacePath) Then
+        If cad44instance.isNotEmpty(sProjectWorkSpacePath) Then
             ' The entry list is separated by colons. Entry 0 is a file name relative to the
             ' workspace path. Each later entry is "name$path" or just "name". For example,
             ' "x.ipj:Normteile$.\teile:Bauteile" checks the workgroup paths (normteile, .\teile)
@@ -434,24 +434,24 @@ Partial Public Class StandardAddInServer
             ' letter.
             Dim CAD44Entries() As String = sProjectWorkSpacePath.Split(":")
             If My.Computer.FileSystem.FileExists(sApplicationOptionPath & CAD44Entries(0)) Then
-                If bCheckContentCenterPath Then
+                If cad44instance.bCheckContentCenterPath Then
                     ' Every ".\" is removed, not only a leading one. The workspace path is
                     ' concatenated directly, so it must end in a backslash. For example,
                     ' "C:\Kurs\" and ".\Content Center Files" give "C:\Kurs\Content Center Files\"
                     ' after the trailing backslash is added.
-                    Dim Next_ContentCenterPath As String = sApplicationOptionPath & sContentCenterPath.Replace(".\", "")
+                    Dim Next_ContentCenterPath As String = sApplicationOptionPath & cad44instance.sContentCenterPath.Replace(".\", "")
                     If Not Next_ContentCenterPath.EndsWith("\") Then Next_ContentCenterPath &= "\"
-                    If Not areEqual(Next_ContentCenterPath.ToLower, m_inventorApplication.DesignProjectManager.ActiveDesignProject.ContentCenterPath.ToLower) Then
+                    If Not cad44instance.areEqual(Next_ContentCenterPath.ToLower, m_inventorApplication.DesignProjectManager.ActiveDesignProject.ContentCenterPath.ToLower) Then
                         bActualProjectOK = False
                         bExtendedProjectChecksPassed = False
-                        iTest = CAD44MessageBox(GetText("Wrong_ContenCenter_Path", "Der Pfad für die Speicherung von Dateien aus dem ContentCenter wurde im Projekt nicht richtig eingestellt.", "", "", ""), 0, 0, "center", "center", 0, 0, "block", 1, "", "", "", -1, "")
-                        If bForceContentCenterPath Or iTest = 2 Then
+                        iTest = cad44instance.CAD44MessageBox(cad44instance.GetText("Wrong_ContenCenter_Path", "Der Pfad für die Speicherung von Dateien aus dem ContentCenter wurde im Projekt nicht richtig eingestellt.", "", "", ""), 0, 0, "center", "center", 0, 0, "block", 1, "", "", "", -1, "")
+                        If cad44instance.bForceContentCenterPath Or iTest = 2 Then
                             StopThisAfterMsgbox(DocumentObject, iTest)
                             Return False
                         End If
                     End If
                 End If
-                If bCheckWorkGroupPaths Then
+                If cad44instance.bCheckWorkGroupPaths Then
                     For iCounter = 1 To CAD44Entries.GetUpperBound(0)
                         Dim CAD44SubEntries() As String = CAD44Entries(iCounter).Split("$")
                         sTemp1 = CAD44SubEntries(0).ToLower
@@ -464,8 +464,8 @@ Partial Public Class StandardAddInServer
                         If WorkgroupPathMissing(m_inventorApplication.DesignProjectManager.ActiveDesignProject.WorkgroupPaths, sTemp1, sTemp2) Then
                             bActualProjectOK = False
                             bExtendedProjectChecksPassed = False
-                            iTest = CAD44MessageBox(GetText("Missing_Workgroup_Path", "Der Arbeitsgruppen-Suchpfad " & CAD44SubEntries(0) & " fehlt oder ist falsch", CAD44SubEntries(0), "", ""), 0, 0, "center", "center", 0, 0, "block", 1, "", "", "", -1, "")
-                            If bForceWorkGroupPaths Or iTest = 2 Then
+                            iTest = cad44instance.CAD44MessageBox(cad44instance.GetText("Missing_Workgroup_Path", "Der Arbeitsgruppen-Suchpfad " & CAD44SubEntries(0) & " fehlt oder ist falsch", CAD44SubEntries(0), "", ""), 0, 0, "center", "center", 0, 0, "block", 1, "", "", "", -1, "")
+                            If cad44instance.bForceWorkGroupPaths Or iTest = 2 Then
                                 StopThisAfterMsgbox(DocumentObject, iTest)
                                 Return False
                             End If
@@ -478,24 +478,24 @@ Partial Public Class StandardAddInServer
 
         ' Writes Partner<number>.ini into the Service44 folder of the workspace, creating the
         ' folder if needed.
-        If isOtherPartnerPossible(sActualProject) Then
-            Dim _CPartner As String = CStr(OtherPartner(sActualProject))
+        If cad44instance.isOtherPartnerPossible(sActualProject) Then
+            Dim _CPartner As String = CStr(cad44instance.OtherPartner(sActualProject))
             Dim _CPartnerPath As String = sApplicationOptionPath & "Service44" & "\"
             If Not My.Computer.FileSystem.DirectoryExists(_CPartnerPath) Then My.Computer.FileSystem.CreateDirectory(_CPartnerPath)
             Dim _FileINI As String = _CPartnerPath & "Partner" & _CPartner & ".ini"
-            INI_WriteValue("Partner", "Partner", CourseID("", "", "", "", ""), _FileINI)
-            INI_WriteValue("Partner", "PartnerNumber", _CPartner, _FileINI)
-            INI_WriteValue("Partner", "Vorname", sFirstName, _FileINI)
+            cad44instance.INI_WriteValue("Partner", "Partner", cad44instance.CourseID("", "", "", "", ""), _FileINI)
+            cad44instance.INI_WriteValue("Partner", "PartnerNumber", _CPartner, _FileINI)
+            cad44instance.INI_WriteValue("Partner", "Vorname", cad44instance.sFirstName, _FileINI)
             '15.04.13 added
             Dim _FileINIGroup As String = _CPartnerPath & "Group.ini"
             ' The first member who writes Group.ini fixes the Inventor version for the group.
             ' Later members with another version are only warned, and the file is not changed.
-            Dim _CAD44Value As String = INI_ReadValue("Group", "GroupInventorVersion", "", _FileINIGroup)
-            If isEmpty(_CAD44Value) Then
-                INI_WriteValue("Group", "GroupInventorVersion", m_inventorApplication.SoftwareVersion.DisplayVersion, _FileINIGroup)
+            Dim _CAD44Value As String = cad44instance.INI_ReadValue("Group", "GroupInventorVersion", "", _FileINIGroup)
+            If cad44instance.isEmpty(_CAD44Value) Then
+                cad44instance.INI_WriteValue("Group", "GroupInventorVersion", m_inventorApplication.SoftwareVersion.DisplayVersion, _FileINIGroup)
             Else
-                If Not areEqual(_CAD44Value, m_inventorApplication.SoftwareVersion.DisplayVersion) Then
-                    CAD44MessageBox(GetText("Group_Not_Using_Same_Inventor_Version",
+                If Not cad44instance.areEqual(_CAD44Value, m_inventorApplication.SoftwareVersion.DisplayVersion) Then
+                    cad44instance.CAD44MessageBox(cad44instance.GetText("Group_Not_Using_Same_Inventor_Version",
                                    "Nicht alle Mitglieder der Gruppe verwenden die gleiche Inventor-Version" & vbCrLf & vbCrLf &
                                    "Dies ist für eine Durchführung des ALTEREL-Kurses nicht möglich.", "", "", ""), 0, 0, "center", "center", 0, 0, "center", 0, "", "", "", -1, "")
                 End If
@@ -520,7 +520,7 @@ Partial Public Class StandardAddInServer
             " [Description]" & cdef.DescriptionText & vbCrLf
         Next
 
-        CAD44MessageBox(sOutput, 0, 0, "center", "center", 0, 0, "center", 0, "", "", "", -1, "")
+        cad44instance.CAD44MessageBox(sOutput, 0, 0, "center", "center", 0, 0, "center", 0, "", "", "", -1, "")
 
     End Sub
 
@@ -531,7 +531,7 @@ Partial Public Class StandardAddInServer
         Dim oAssemblyInspectTab As RibbonTab = oAssemblyRibbon.RibbonTabs("id_TabInspect")
         ' The same internal panel name is used on each ribbon. The panels are separate because
         ' they belong to different tabs.
-        Dim oAssemblyPanel As RibbonPanel = oAssemblyInspectTab.RibbonPanels.Add(GetText("CAD_Inspections", "ALTEREL Prüfungen", "", "", ""), "CAD44Panel", m_ClientID, "", False)
+        Dim oAssemblyPanel As RibbonPanel = oAssemblyInspectTab.RibbonPanels.Add(cad44instance.GetText("CAD_Inspections", "ALTEREL Prüfungen", "", "", ""), "CAD44Panel", m_ClientID, "", False)
         ' The second argument selects the large icon. Admin buttons below use small icons.
         oAssemblyPanel.CommandControls.AddButton(m_CAD44buttonCheckAll, True, True, "", False)
         oAssemblyPanel.CommandControls.AddButton(m_CAD44buttonCheckComponents, True, True, "", False)
@@ -540,7 +540,7 @@ Partial Public Class StandardAddInServer
         oAssemblyPanel.CommandControls.AddButton(m_CAD44buttonCheckFolders, True, True, "", False)
         oAssemblyPanel.CommandControls.AddButton(m_CAD44buttonListConstraints, True, True, "", False)
         oAssemblyPanel.CommandControls.AddButton(m_CAD44buttonRequiredConstraints, True, True, "", False)
-        If bAdminMode Then
+        If cad44instance.bAdminMode Then
             ' The admin-only buttons, including Help, appear on the assembly and part ribbons only
             ' in admin mode. The start ribbon always gets Help.
             oAssemblyPanel.CommandControls.AddButton(m_CAD44buttonWriteComponents, False, True, "", False)
@@ -551,9 +551,9 @@ Partial Public Class StandardAddInServer
 
         Dim oPartRibbon As Ribbon = oUserInterfaceManager.Ribbons("Part")
         Dim oPartInspectTab As RibbonTab = oPartRibbon.RibbonTabs("id_TabInspect")
-        Dim oPartPanel As RibbonPanel = oPartInspectTab.RibbonPanels.Add(GetText("CAD_Inspections", "ALTEREL Prüfungen", "", "", ""), "CAD44Panel", m_ClientID, "", False)
+        Dim oPartPanel As RibbonPanel = oPartInspectTab.RibbonPanels.Add(cad44instance.GetText("CAD_Inspections", "ALTEREL Prüfungen", "", "", ""), "CAD44Panel", m_ClientID, "", False)
         oPartPanel.CommandControls.AddButton(m_CAD44buttonCheckConstElems, True, True, "", False)
-        If bAdminMode Then
+        If cad44instance.bAdminMode Then
             oPartPanel.CommandControls.AddButton(m_CAD44buttonWriteConstElems, False, True, "", False)
             oPartPanel.CommandControls.AddButton(m_CAD44buttonBoundingBox, False, True, "", False)
             oPartPanel.CommandControls.AddButton(m_CAD44buttonHelp, False, True, "", False)
@@ -565,22 +565,22 @@ Partial Public Class StandardAddInServer
         ' Tab priority: id_GetStarted wins and ends the search, then id_TabTools, then the first
         ' tab. The name stays empty only when the ribbon has no tabs.
         For iTab As Integer = 1 To oZeroDocRibbon.RibbonTabs.Count
-            If isEmpty(sTabName) Then sTabName = oZeroDocRibbon.RibbonTabs(iTab).InternalName
-            If areEqual("id_GetStarted", oZeroDocRibbon.RibbonTabs(iTab).InternalName) Then
+            If cad44instance.isEmpty(sTabName) Then sTabName = oZeroDocRibbon.RibbonTabs(iTab).InternalName
+            If cad44instance.areEqual("id_GetStarted", oZeroDocRibbon.RibbonTabs(iTab).InternalName) Then
                 sTabName = oZeroDocRibbon.RibbonTabs(iTab).InternalName
                 Exit For
             End If
-            If areEqual("id_TabTools", oZeroDocRibbon.RibbonTabs(iTab).InternalName) Then sTabName = oZeroDocRibbon.RibbonTabs(iTab).InternalName
+            If cad44instance.areEqual("id_TabTools", oZeroDocRibbon.RibbonTabs(iTab).InternalName) Then sTabName = oZeroDocRibbon.RibbonTabs(iTab).InternalName
         Next
-        If isEmpty(sTabName) Then
-            CAD44MessageBox(GetText("No_Start_TAB_Found", "No startup ribbob tab found. No Help-Page available", "", "", ""), 0, 0, "center", "center", 0, 0, "center", 0, "", "", "", -1, "")
+        If cad44instance.isEmpty(sTabName) Then
+            cad44instance.CAD44MessageBox(cad44instance.GetText("No_Start_TAB_Found", "No startup ribbob tab found. No Help-Page available", "", "", ""), 0, 0, "center", "center", 0, 0, "center", 0, "", "", "", -1, "")
         Else
             oZeroDocTab = oZeroDocRibbon.RibbonTabs(sTabName)
-            Dim oZeroDocPanel As RibbonPanel = oZeroDocTab.RibbonPanels.Add(GetText("CAD_Inspections", "ALTEREL Prüfungen", "", "", ""), "CAD44Panel", m_ClientID, "", False)
+            Dim oZeroDocPanel As RibbonPanel = oZeroDocTab.RibbonPanels.Add(cad44instance.GetText("CAD_Inspections", "ALTEREL Prüfungen", "", "", ""), "CAD44Panel", m_ClientID, "", False)
             oZeroDocPanel.CommandControls.AddButton(m_CAD44buttonHelp, True, True, "", False)
-            If bAdminMode Then oZeroDocPanel.CommandControls.AddButton(m_CAD44buttonConvertFiles, True, True, "", False)
+            If cad44instance.bAdminMode Then oZeroDocPanel.CommandControls.AddButton(m_CAD44buttonConvertFiles, True, True, "", False)
         End If
-        DebugMsgBox("End of CreateOrUpdateRibbonUserInterface", 7)
+        cad44instance.DebugMsgBox("End of CreateOrUpdateRibbonUserInterface", 7)
     End Sub
 
     Private Sub CreateClassicInterface()
@@ -589,7 +589,7 @@ Partial Public Class StandardAddInServer
         Dim oPanelBar As CommandBar = oAssemblyEnvironment.PanelBar.DefaultCommandBar
         oPanelBar.Controls.AddButton(m_CAD44buttonCheckConstraints, 0)
         oPanelBar.Controls.AddButton(m_CAD44buttonCheckFolders, 0)
-        If bAdminMode Then oPanelBar.Controls.AddButton(m_CAD44buttonWriteConstraints, 0)
+        If cad44instance.bAdminMode Then oPanelBar.Controls.AddButton(m_CAD44buttonWriteConstraints, 0)
     End Sub
 
     Private Function GetUserParameter(ByVal poParameters As Parameters) As String
@@ -599,8 +599,8 @@ Partial Public Class StandardAddInServer
                 ' Each parameter is prepended, so the result lists parameters in reverse order.
                 ' For example, A then B gives "B:units:expr:value:exposed;A:...". With no matching
                 ' parameter, the result is an empty string.
-                If Not isEmpty(sResult) Then sResult = ";" & sResult
-                sResult = poParameters(iParameter).Name & ":" & poParameters(iParameter).Units & ":" & ReduceExpression(poParameters(iParameter).Expression) & ":" & poParameters(iParameter).Value & ":" & poParameters(iParameter).ExposedAsProperty & sResult
+                If Not cad44instance.isEmpty(sResult) Then sResult = ";" & sResult
+                sResult = poParameters(iParameter).Name & ":" & poParameters(iParameter).Units & ":" & cad44instance.ReduceExpression(poParameters(iParameter).Expression) & ":" & poParameters(iParameter).Value & ":" & poParameters(iParameter).ExposedAsProperty & sResult
             End If
         Next
         Return sResult

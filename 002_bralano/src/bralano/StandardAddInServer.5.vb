@@ -13,26 +13,26 @@ Partial Public Class StandardAddInServer
     ''' file version when fewer items match. It reports missing, additional and double items,
     ''' records the result and can offer matching suggestions.
     ''' </summary>
-    Public Sub CheckItems(ByVal psKind As String, ByVal poDocument As Document, Optional ByVal pbUserCheck As Boolean = True, Optional ByVal psActualFile As String = "", Optional ByVal psDerivateChar As String = "")
+    Public Overloads Sub CheckItems(ByVal psKind As String, ByVal poDocument As Document, Optional ByVal pbUserCheck As Boolean = True, Optional ByVal psActualFile As String = "", Optional ByVal psDerivateChar As String = "")
 
         'Check one item kind (Component, Constraint, Constraint Elements) of document
 
-        sCollectedNamesDuringCheck = ""
+        cad44instance.sCollectedNamesDuringCheck = ""
 
 
         ' Part documents have no assembly constraints or occurrences, so these kinds return at
         ' once. No result is written and bContinue keeps its previous value.
-        If poDocument.DocumentType = DocumentTypeEnum.kPartDocumentObject And (areEqual(psKind, "Constraint") Or areEqual(psKind, "Component")) Then
+        If poDocument.DocumentType = DocumentTypeEnum.kPartDocumentObject And (cad44instance.areEqual(psKind, "Constraint") Or cad44instance.areEqual(psKind, "Component")) Then
             Exit Sub
         End If
 
 
         'check must be a assembly or partdocument
-        sDebugProcedure = "CheckItems"
-        iDebugLevel = 2
+        cad44instance.sDebugProcedure = "CheckItems"
+        cad44instance.iDebugLevel = 2
 
-        sDebugPlace = "Start"
-        DebugMsgBox(sDebugPlace, 3)
+        cad44instance.sDebugPlace = "Start"
+        cad44instance.DebugMsgBox(cad44instance.sDebugPlace, 3)
 
 
         Dim sActualFile As String
@@ -83,12 +83,12 @@ Partial Public Class StandardAddInServer
         ReDim astrDouble(-1)
         ReDim astrNotice(-1)
 
-        sDesignParameterTestValue = ""
-        sDebugPlace = "Start 3"
-        DebugMsgBox(sDebugPlace, 3)
+        cad44instance.sDesignParameterTestValue = ""
+        cad44instance.sDebugPlace = "Start 3"
+        cad44instance.DebugMsgBox(cad44instance.sDebugPlace, 3)
 
         ' An empty psActualFile means the document's own file is checked.
-        If isEmpty(psActualFile) Then
+        If cad44instance.isEmpty(psActualFile) Then
             sActualFile = poDocument.FullFileName
         Else
             sActualFile = psActualFile
@@ -102,7 +102,7 @@ Partial Public Class StandardAddInServer
         ' text. Three expected items give 2 + 1 = 3, and a single empty entry gives 0. This needs
         ' GetExpectedData to return at least one element, because astrExpected(0) is read.
         iExpectedCount = astrExpected.GetUpperBound(0)
-        If isNotEmpty(astrExpected(0)) Then
+        If cad44instance.isNotEmpty(astrExpected(0)) Then
             iExpectedCount = iExpectedCount + 1
         End If
         'iExpectedCount shows the number of items which are expected. If astrExpected is empty, iExpectedCount = 0
@@ -110,7 +110,7 @@ Partial Public Class StandardAddInServer
         DrawLastWrongBoundingBox(pbUserCheck)
 
         If isStepGeneratedFile(poDocument) Then
-            If pbUserCheck Then CAD44MessageBox(GetText("No_Test_Of_Step_Generated_Files", _
+            If pbUserCheck Then cad44instance.CAD44MessageBox(cad44instance.GetText("No_Test_Of_Step_Generated_Files", _
                 "Aus Step-Dateien generierte Komponenten nicht überprüft.", "", "", ""), 0, 0, "center", "center", 0, 0, "center", 0, "", "", "", -1, "")
             WriteItemCheckWithOutTest(pbUserCheck, GetCheckFileName(sActualFile), GetProjectName())
             bContinue = False
@@ -118,7 +118,7 @@ Partial Public Class StandardAddInServer
         End If
 
         If isContentCenterFile(poDocument) Then
-            If pbUserCheck Then CAD44MessageBox(GetText("No_Test_Of_By_ContentCenter_Generated_Files", _
+            If pbUserCheck Then cad44instance.CAD44MessageBox(cad44instance.GetText("No_Test_Of_By_ContentCenter_Generated_Files", _
                 "Aus dem Inhaltscenter generierte Komponenten nicht überprüft.", "", "", ""), 0, 0, "center", "center", 0, 0, "center", 0, "", "", "", -1, "")
             WriteItemCheckWithOutTest(pbUserCheck, GetCheckFileName(sActualFile), GetProjectName())
             bContinue = False
@@ -128,17 +128,17 @@ Partial Public Class StandardAddInServer
         If isCAD44DeliveredFile(poDocument) Then
             ' Delivered files are checked only when bCAD44FileChecked is set or in admin mode.
             ' Even then, a file whose "Geometriefehler" property is "Known" is skipped.
-            If Not bCAD44FileChecked And Not bAdminMode Then
+            If Not cad44instance.bCAD44FileChecked And Not cad44instance.bAdminMode Then
 
-                If pbUserCheck Then CAD44MessageBox(GetText("No_Test_Of_Delivered_Files", _
+                If pbUserCheck Then cad44instance.CAD44MessageBox(cad44instance.GetText("No_Test_Of_Delivered_Files", _
                     "Gelieferte Dateien werden nicht überprüft.", "", "", ""), 0, 0, "center", "center", 0, 0, "center", 0, "", "", "", -1, "")
                 bContinue = False
                 WriteItemCheckWithOutTest(pbUserCheck, GetCheckFileName(sActualFile), GetProjectName())
                 Exit Sub
             End If
-            Dim sGeometryErrorState As String = poDocument.PropertySets(sCAD44PropertySet)("Geometriefehler").Value.ToString()
-            If areEqual(sGeometryErrorState, "Known") Then
-                If pbUserCheck Then CAD44MessageBox(GetText("No_Test_Of_This_Delivered_File", _
+            Dim sGeometryErrorState As String = poDocument.PropertySets(cad44instance.sCAD44PropertySet)("Geometriefehler").Value.ToString()
+            If cad44instance.areEqual(sGeometryErrorState, "Known") Then
+                If pbUserCheck Then cad44instance.CAD44MessageBox(cad44instance.GetText("No_Test_Of_This_Delivered_File", _
                     "Diese gelieferte Datei wird nicht überprüft.", "", "", ""), 0, 0, "center", "center", 0, 0, "center", 0, "", "", "", -1, "")
                 bContinue = False
                 WriteItemCheckWithOutTest(pbUserCheck, GetCheckFileName(sActualFile), GetProjectName())
@@ -149,7 +149,7 @@ Partial Public Class StandardAddInServer
 
         ' Unsaved delivered files leave without writing any check result.
         If isCAD44DeliveredToProceedFileUnsaved(poDocument) Then
-            If pbUserCheck Then CAD44MessageBox(GetText("No_Test_Of_Delivered_Unsaved_Files", _
+            If pbUserCheck Then cad44instance.CAD44MessageBox(cad44instance.GetText("No_Test_Of_Delivered_Unsaved_Files", _
                 "Bitte zunächst Datei speichern.", "", "", ""), 0, 0, "center", "center", 0, 0, "center", 0, "", "", "", -1, "")
             bContinue = False
             Exit Sub
@@ -160,16 +160,16 @@ Partial Public Class StandardAddInServer
         bContinue = True
 
         'determine trivial solution: no expected items
-        bExpectedEmpty = isEmpty(astrExpected(0))
+        bExpectedEmpty = cad44instance.isEmpty(astrExpected(0))
 
-        If bRecordingData Then
+        If cad44instance.bRecordingData Then
             Select Case psKind
                 Case "Constraint"
-                    poDocument.PropertySets(sCAD44PropertySet)("Beziehungen-Checks").Value += 1
+                    poDocument.PropertySets(cad44instance.sCAD44PropertySet)("Beziehungen-Checks").Value += 1
                 Case "Component"
-                    poDocument.PropertySets(sCAD44PropertySet)("Komponenten-Checks").Value += 1
+                    poDocument.PropertySets(cad44instance.sCAD44PropertySet)("Komponenten-Checks").Value += 1
                 Case "ConstElem"
-                    poDocument.PropertySets(sCAD44PropertySet)("Konst.-Elemente-Checks").Value += 1
+                    poDocument.PropertySets(cad44instance.sCAD44PropertySet)("Konst.-Elemente-Checks").Value += 1
             End Select
         End If
 
@@ -184,7 +184,7 @@ Partial Public Class StandardAddInServer
             Exit Sub
         End If
 
-        If Not PathesAndChecksOK(psKind, poDocument, pbUserCheck, bCheckComponentChecked, bForceComponentChecked) Then
+        If Not PathesAndChecksOK(psKind, poDocument, pbUserCheck, cad44instance.bCheckComponentChecked, cad44instance.bForceComponentChecked) Then
             WriteItemCheck(pbUserCheck, GetCheckFileName(sActualFile), GetProjectName(), psKind, "NotOK", "")
             Exit Sub
         End If
@@ -197,8 +197,8 @@ Partial Public Class StandardAddInServer
         End If
 
 
-        sDebugPlace = "Get Test Data"
-        DebugMsgBox(sDebugPlace, 3)
+        cad44instance.sDebugPlace = "Get Test Data"
+        cad44instance.DebugMsgBox(cad44instance.sDebugPlace, 3)
 
         Select Case psKind
 
@@ -227,16 +227,16 @@ Partial Public Class StandardAddInServer
                 ' With no constraints, Count is 0 and the size of -1 gives empty arrays.
                 ReDim astrFound(iCount - 1)
                 ReDim astrResOriginal(iCount - 1)
-                sDebugPlace = "Get constraints"
+                cad44instance.sDebugPlace = "Get constraints"
 
 
                 For iCount = 1 To oConstraints.Count
-                    astrFound(iCount - 1) = GetConstraintIdentifier(oConstraints.Item(iCount), True)
+                    astrFound(iCount - 1) = cad44instance.GetConstraintIdentifier(oConstraints.Item(iCount), True)
                     ' An "@" in a constraint name stops the whole check without writing a result.
                     ' In a batch check the code "Constraint3;" is appended to sGeometryErrors.
                     If oConstraints.Item(iCount).Name.IndexOf("@") > -1 Then
                         If pbUserCheck Then
-                            CAD44MessageBox(GetText("Wrong_Sign_In_Name", sItemText & ": " & oConstraints.Item(iCount).Name & vbNewLine & vbNewLine & _
+                            cad44instance.CAD44MessageBox(cad44instance.GetText("Wrong_Sign_In_Name", sItemText & ": " & oConstraints.Item(iCount).Name & vbNewLine & vbNewLine & _
                                 "Name darf kein @ enthalten.", sItemText, oConstraints.Item(iCount).Name, "@"), 0, 0, "center", "center", 0, 0, "center", 0, "", "", "", -1, "")
                         Else
                             sGeometryErrors = sGeometryErrors & "Constraint3;"
@@ -282,14 +282,14 @@ EndConstraints:
                     ' "Component5;".
                     If oComponents.Item(iCount).Name.IndexOf("±"c) > -1 Then
                         If pbUserCheck Then
-                            CAD44MessageBox(GetText("Wrong_Sign_In_Name", sItemText & ": " & oComponents.Item(iCount).Name & vbNewLine & vbNewLine & _
+                            cad44instance.CAD44MessageBox(cad44instance.GetText("Wrong_Sign_In_Name", sItemText & ": " & oComponents.Item(iCount).Name & vbNewLine & vbNewLine & _
                                 "Name darf kein ± enthalten.", sItemText, oComponents.Item(iCount).Name, "±"), 0, 0, "center", "center", 0, 0, "center", 0, "", "", "", -1, "")
                         Else
                             sGeometryErrors = sGeometryErrors & "Component5;"
                         End If
                         Exit Sub
                     End If
-                    astrFound(iCount - 1) = GetComponentIdentifier(oComponents.Item(iCount), True)
+                    astrFound(iCount - 1) = cad44instance.GetComponentIdentifier(oComponents.Item(iCount), True)
 
                 Next
 
@@ -356,24 +356,24 @@ EndConstraints:
                 ReDim astrResOriginal(iUCSCount + iUserPointCount + iAxisCount + iPlaneCount + iCountFullItems + iCountWelds - 1)
 
                 For iCount = 1 To iUCSCount
-                    astrTempArray(iCount - 1) = GetUCSIdentifier(oUCS.Item(iCount), True)
+                    astrTempArray(iCount - 1) = cad44instance.GetUCSIdentifier(oUCS.Item(iCount), True)
                 Next
                 'added 13.11.2012
                 iPivot = iUCSCount
                 For iCount = 2 To oWPoints.Count
                     'origin and terminal are not counted
-                    astrTempArray(iCount - 2 + iPivot) = GetWorkObjectIdentifier(oWPoints.Item(iCount), True)
+                    astrTempArray(iCount - 2 + iPivot) = cad44instance.GetWorkObjectIdentifier(oWPoints.Item(iCount), True)
                 Next
 
                 iPivot = iPivot + iUserPointCount
                 For iCount = 4 To oAxes.Count
                     'The first three origin axis are not counted
-                    astrTempArray(iCount - 4 + iPivot) = GetWorkObjectIdentifier(oAxes.Item(iCount), True)
+                    astrTempArray(iCount - 4 + iPivot) = cad44instance.GetWorkObjectIdentifier(oAxes.Item(iCount), True)
                 Next
                 iPivot = iPivot + iAxisCount
                 For iCount = 4 To oPlanes.Count
                     'The first three origin planes are not counted
-                    astrTempArray(iCount - 4 + iPivot) = GetWorkObjectIdentifier(oPlanes.Item(iCount), True)
+                    astrTempArray(iCount - 4 + iPivot) = cad44instance.GetWorkObjectIdentifier(oPlanes.Item(iCount), True)
                 Next
 
 
@@ -385,7 +385,7 @@ EndConstraints:
                     Else
                         oPartFeature = oFeatures.Item(iCount)
                     End If
-                    astrTempArray(iCount + iPivot - 1) = GetFeatureIdentifier(oPartFeature)
+                    astrTempArray(iCount + iPivot - 1) = cad44instance.GetFeatureIdentifier(oPartFeature)
 
                 Next
                 iPivot = iPivot + iCountFullItems
@@ -394,7 +394,7 @@ EndConstraints:
                 For iCount = 1 To iCountWelds
                     Dim oWeld As Weld
                     oWeld = oWelds.Item(iCount)
-                    astrTempArray(iCount + iPivot - 1) = GetWeldIdentifier(oWeld)
+                    astrTempArray(iCount + iPivot - 1) = cad44instance.GetWeldIdentifier(oWeld)
                 Next
 
                 Dim icntFound As Integer = -1
@@ -404,7 +404,7 @@ EndConstraints:
                 ' example, 4 slots with 2 filled give 1, which is 2 elements. With no filled slots
                 ' it becomes 0, so astrFound still has one element, which is set to "" below.
                 For iCount = 0 To astrTempArray.GetUpperBound(0)
-                    If Not isEmpty(astrTempArray(iCount)) Then
+                    If Not cad44instance.isEmpty(astrTempArray(iCount)) Then
                         icntFound = icntFound + 1
                     End If
                 Next
@@ -417,13 +417,13 @@ EndConstraints:
                 icntFound = 0
 
                 For iCount = 0 To astrTempArray.GetUpperBound(0)
-                    If Not isEmpty(astrTempArray(iCount)) Then
+                    If Not cad44instance.isEmpty(astrTempArray(iCount)) Then
                         astrFound(icntFound) = astrTempArray(iCount)
                         icntFound = icntFound + 1
                     End If
                 Next
 
-                DebugMsgBox("Counts " & iUCSCount & " - " & iAxisCount & " - " & iPlaneCount & " - " & iUserPointCount & " - " & astrFound.GetUpperBound(0), 3)
+                cad44instance.DebugMsgBox("Counts " & iUCSCount & " - " & iAxisCount & " - " & iPlaneCount & " - " & iUserPointCount & " - " & astrFound.GetUpperBound(0), 3)
 
         End Select
 
@@ -435,20 +435,20 @@ EndConstraints:
             End If
         Next
 
-        sDebugPlace = "Write Data to general ini"
-        If iDebugLevel > 2 Then
+        cad44instance.sDebugPlace = "Write Data to general ini"
+        If cad44instance.iDebugLevel > 2 Then
 
 
-            INI_EmptySection(sActualFile, sGeneralIniFile)
+            cad44instance.INI_EmptySection(sActualFile, cad44instance.sGeneralIniFile)
 
 
             Dim iDoneItems As Integer = 1
 
             For iCount = 0 To astrFound.GetUpperBound(0)
-                DebugMsgBox(astrFound(iCount), 3)
-                If Not isEmpty(astrFound(iCount)) Then
+                cad44instance.DebugMsgBox(astrFound(iCount), 3)
+                If Not cad44instance.isEmpty(astrFound(iCount)) Then
                     ' The keys count only non-empty items and start at 1.
-                    INI_WriteValue(sActualFile, "Constraint" & LeadingZeroes(iDoneItems), astrFound(iCount), sGeneralIniFile)
+                    cad44instance.INI_WriteValue(sActualFile, "Constraint" & cad44instance.LeadingZeroes(iDoneItems), astrFound(iCount), cad44instance.sGeneralIniFile)
                     iDoneItems = iDoneItems + 1
                 End If
             Next
@@ -467,8 +467,8 @@ EndConstraints:
         Dim astrResActual As String() = astrExpectedActual 'for internal use
 
 
-        sDebugPlace = "Find matching data"
-        DebugMsgBox(sDebugPlace, 3)
+        cad44instance.sDebugPlace = "Find matching data"
+        cad44instance.DebugMsgBox(cad44instance.sDebugPlace, 3)
 
         iMatchCount = MatchData(psKind, astrExpected, astrFound, astrResActual, sRecordedMatches)
 
@@ -482,8 +482,8 @@ EndConstraints:
 
         '-------------------Find the previous version-------------------------
 
-        sDebugPlace = "Find entries which might Not de done already"
-        DebugMsgBox(sDebugPlace, 3)
+        cad44instance.sDebugPlace = "Find entries which might Not de done already"
+        cad44instance.DebugMsgBox(cad44instance.sDebugPlace, 3)
 
         Dim iCheckedItem As Integer = 0
         Dim bNotLatest As Boolean
@@ -496,9 +496,9 @@ EndConstraints:
         If iMatchCount < iExpectedCount Then
 
             iPrevVersionMatchesCount = 0
-            sEndVersion = EndVersion(sActualFile)
+            sEndVersion = cad44instance.EndVersion(sActualFile)
 
-            If Not isEmpty(sEndVersion) Then
+            If Not cad44instance.isEmpty(sEndVersion) Then
 
                 ' Asc takes the first character of the end version. The loop tries that letter and
                 ' then every letter down to "a" (97), stopping at the first derived file that
@@ -506,7 +506,7 @@ EndConstraints:
                 ' to "a" and marked as missing.
                 Dim intChar As Integer = Asc(sEndVersion)
                 For intChar = intChar To 97 Step -1
-                    If Not My.Computer.FileSystem.FileExists(DetermineDerivatedFile(sActualFile, Chr(intChar), "?", "")) Then
+                    If Not My.Computer.FileSystem.FileExists(cad44instance.DetermineDerivatedFile(sActualFile, Chr(intChar), "?", "")) Then
                     Else
                         Exit For
                     End If
@@ -516,7 +516,7 @@ EndConstraints:
                     bDerivatedFileExists = False
                 End If
 
-                If Not isEmpty(psDerivateChar) Then
+                If Not cad44instance.isEmpty(psDerivateChar) Then
                     intChar = Asc(psDerivateChar)
                 End If
 
@@ -532,17 +532,17 @@ EndConstraints:
                         ' This is true only when i is the letter directly below the end version.
                         bIsLatest = (i + 1) = Asc(sEndVersion)
 
-                        sTestFile = DetermineDerivatedFile(sActualFile.Replace(GetWorkSpacePath(), ""), Chr(i), "?", "_")
+                        sTestFile = cad44instance.DetermineDerivatedFile(sActualFile.Replace(GetWorkSpacePath(), ""), Chr(i), "?", "_")
                         sDerivatedFile = sTestFile
                         'Bug 866
-                        FillArray(sHeaderText & sTestFile, astrOptions, sGeneralIniFile, -1, True)
+                        cad44instance.FillArray(sHeaderText & sTestFile, astrOptions, cad44instance.sGeneralIniFile, -1, True)
                         If astrOptions.Length > 0 Then
                             'found a good one
-                            sDerivatedFile = DetermineDerivatedFile(sActualFile.Replace(GetWorkSpacePath(), ""), Chr(i), "?", "_")
+                            sDerivatedFile = cad44instance.DetermineDerivatedFile(sActualFile.Replace(GetWorkSpacePath(), ""), Chr(i), "?", "_")
                             sPreviousVersion = Chr(i)
                             iCheckedItem = i
                             iPrevVersionMatchesCount = astrOptions.GetLength(0)
-                            If isNotEmpty(astrOptions(0)) Then
+                            If cad44instance.isNotEmpty(astrOptions(0)) Then
                                 iPrevVersionMatchesCount = iPrevVersionMatchesCount + 1
                             End If
                             Exit For
@@ -564,7 +564,7 @@ EndConstraints:
                 ' items than were recorded for it. It is also dropped when nothing was recorded
                 ' there while the document does contain items.
                 If iMatchCount > iPrevVersionMatchesCount Then bNotLatest = False
-                If iPrevVersionMatchesCount = 0 And isNotEmpty(astrFound(0)) Then bNotLatest = False
+                If iPrevVersionMatchesCount = 0 And cad44instance.isNotEmpty(astrFound(0)) Then bNotLatest = False
                 If bNotLatest Then
 
                     'redo array
@@ -594,13 +594,13 @@ EndConstraints:
                         sPreviousVersion = sEndVersion
                         Dim bFound As Boolean = False
                         For i = intChar To Asc(sEndVersion)
-                            sTestFile = DetermineDerivatedFile(sActualFile.Replace(GetWorkSpacePath(), ""), Chr(i), "?", "_")
+                            sTestFile = cad44instance.DetermineDerivatedFile(sActualFile.Replace(GetWorkSpacePath(), ""), Chr(i), "?", "_")
                             sDerivatedFile = sTestFile
                             'Bug 866
-                            FillArray(sHeaderText & sTestFile, astrOptions, sGeneralIniFile, -1, True)
+                            cad44instance.FillArray(sHeaderText & sTestFile, astrOptions, cad44instance.sGeneralIniFile, -1, True)
                             If astrOptions.GetUpperBound(0) > -1 Then
                                 'found a good one
-                                sDerivatedFile = DetermineDerivatedFile(sActualFile.Replace(GetWorkSpacePath(), ""), Chr(i), "?", "_")
+                                sDerivatedFile = cad44instance.DetermineDerivatedFile(sActualFile.Replace(GetWorkSpacePath(), ""), Chr(i), "?", "_")
                                 sPreviousVersion = Chr(i)
                                 iCheckedItem = i
                                 bFound = True
@@ -677,22 +677,22 @@ EndConstraints:
         End If
 
 
-        sDebugPlace = "Find double entries"
-        DebugMsgBox(sDebugPlace, 3)
+        cad44instance.sDebugPlace = "Find double entries"
+        cad44instance.DebugMsgBox(cad44instance.sDebugPlace, 3)
 
         'find double entries
         'Items which remain in astrFound and are still in the expected list are reported as double items
         'and wont be taken into account in the next test.
         For iCount = 0 To astrFound.GetUpperBound(0)
 
-            If Not isEmpty(astrFound(iCount)) Then
+            If Not cad44instance.isEmpty(astrFound(iCount)) Then
 
 
                 ' Array.IndexOf uses exact, case-sensitive string equality.
                 i = Array.IndexOf(astrExpectedActual, astrFound(iCount))
 
                 If Not i = -1 Then  'Find the double items
-                    DebugMsgBox("Double Item " & astrFound(iCount), 3)
+                    cad44instance.DebugMsgBox("Double Item " & astrFound(iCount), 3)
                     AddItemToStringArray(astrDouble, astrFound(iCount))
                     astrFound(iCount) = ""
                     iResDoubleItems = iResDoubleItems + 1 'used to check if astrDouble has to be tested or not
@@ -702,8 +702,8 @@ EndConstraints:
 
         Next iCount
 
-        sDebugPlace = "Find additional items"
-        DebugMsgBox(sDebugPlace, 3)
+        cad44instance.sDebugPlace = "Find additional items"
+        cad44instance.DebugMsgBox(cad44instance.sDebugPlace, 3)
 
         'fill items which indicate too much: Too much constraints or components in comparison to Set
         'astrFound contains Too much entries after next loop
@@ -711,7 +711,7 @@ EndConstraints:
 
         For iCount = 0 To astrFound.GetUpperBound(0)
 
-            If Not isEmpty(astrFound(iCount)) And Not areEqual(astrFound(iCount), " ") Then
+            If Not cad44instance.isEmpty(astrFound(iCount)) And Not cad44instance.areEqual(astrFound(iCount), " ") Then
                 If iCount > iResAdditionalItems Then
                     astrFound(iResAdditionalItems) = astrFound(iCount)
                     'Get the information for "Not" if an item has a "Not" and is an item which should not be there
@@ -727,16 +727,16 @@ EndConstraints:
 
         Next
 
-        sDebugPlace = "Find missing items"
-        DebugMsgBox(sDebugPlace, 3)
+        cad44instance.sDebugPlace = "Find missing items"
+        cad44instance.DebugMsgBox(cad44instance.sDebugPlace, 3)
 
         'find missing items
         For iCount = 0 To astrExpected.GetUpperBound(0)
             'Missing items: items which are expected, but are
             'not found in cad models which were analysed
 
-            If Not isEmpty(astrExpected(iCount)) Then
-                DebugMsgBox("Missing Item: " & astrExpected(iCount) & "-", 3)
+            If Not cad44instance.isEmpty(astrExpected(iCount)) Then
+                cad44instance.DebugMsgBox("Missing Item: " & astrExpected(iCount) & "-", 3)
                 If iCount > iResFaultItems Then
                     astrExpected(iResFaultItems) = astrExpected(iCount)
 
@@ -749,8 +749,8 @@ EndConstraints:
             End If
         Next
 
-        sDebugPlace = "Find entries which which should be ignored"
-        DebugMsgBox(sDebugPlace, 3)
+        cad44instance.sDebugPlace = "Find entries which which should be ignored"
+        cad44instance.DebugMsgBox(cad44instance.sDebugPlace, 3)
 
         'Remove entries which may be ignored
         'by searching "suppressed" at the end of entries
@@ -760,7 +760,7 @@ EndConstraints:
         ' skipped.
         For iCount = iVersionIndex To 0 Step -1
             If isException(astrFound(iCount), MapKindToException(psKind)) And astrFound(iCount).EndsWith("suppressed;") Then
-                DebugMsgBox("Ignoring Item " & astrFound(iCount), 3)
+                cad44instance.DebugMsgBox("Ignoring Item " & astrFound(iCount), 3)
                 astrFound(iCount) = astrFound(iVersionIndex)
                 astrResOriginal(iCount) = astrResOriginal(iVersionIndex)
                 astrFound(iVersionIndex) = ""
@@ -775,7 +775,7 @@ EndConstraints:
             iVersionResCount = iResFaultItems - 1
             For iCount = iVersionResCount To 0 Step -1
                 If isException(astrExpected(iCount), MapKindToException(psKind)) Then
-                    DebugMsgBox("Ignoring Item " & astrExpected(iCount), 3)
+                    cad44instance.DebugMsgBox("Ignoring Item " & astrExpected(iCount), 3)
                     astrExpected(iCount) = astrExpected(iVersionResCount)
                     astrExpected(iVersionResCount) = ""
                     iVersionResCount = iVersionResCount - 1
@@ -784,10 +784,10 @@ EndConstraints:
             Next
         End If
 
-        sDebugPlace = "Determine result"
+        cad44instance.sDebugPlace = "Determine result"
 
 
-        DebugMsgBox(sDebugPlace & " - " & iResFaultItems & " - " & iResAdditionalItems & " - " & iResDoubleItems, 3)
+        cad44instance.DebugMsgBox(cad44instance.sDebugPlace & " - " & iResFaultItems & " - " & iResAdditionalItems & " - " & iResDoubleItems, 3)
 
         ' In a batch check, missing items add psKind & "1;" and doubles add psKind & "2;".
         ' Additional items alone do not fail the check.
@@ -812,7 +812,7 @@ EndConstraints:
 
             WriteItemCheck(pbUserCheck, GetCheckFileName(sActualFile), GetProjectName(), psKind, "OK", "")
             'hack. Baugruppe enthält nur BKS in baugruppe.
-            If areEqual(psKind, "ConstElem") And areEqual(IO.Path.GetExtension(poDocument.FullFileName), ".ipt") Then
+            If cad44instance.areEqual(psKind, "ConstElem") And cad44instance.areEqual(IO.Path.GetExtension(poDocument.FullFileName), ".ipt") Then
                 WriteItemCheck(pbUserCheck, GetCheckFileName(sActualFile), GetProjectName(), "Component", "OK", "")
                 WriteItemCheck(pbUserCheck, GetCheckFileName(sActualFile), GetProjectName(), "Constraint", "OK", "")
 
@@ -829,7 +829,7 @@ EndConstraints:
                 Next
                 sPopup = ItemsNotice(astrNotice, iResAdditionalItems, "Additional", psKind)
                 sPopup = AddDesignParameterTested(sPopup)
-                CAD44MessageBox(sPopup, 0, 0, "center", "center", 0, 0, "center", 0, "", "", "", -1, "")
+                cad44instance.CAD44MessageBox(sPopup, 0, 0, "center", "center", 0, 0, "center", 0, "", "", "", -1, "")
             End If
 
             Dim sEmptyMatchResults As String = ""
@@ -845,29 +845,29 @@ EndConstraints:
                 Select Case psKind
 
                     Case "Constraint"
-                        sEmptyMatchResults = GetText("No_Constraints_In_Assembly", "Für die Baugruppe " & sBaseName &
+                        sEmptyMatchResults = cad44instance.GetText("No_Constraints_In_Assembly", "Für die Baugruppe " & sBaseName &
                             " sind keine Beziehungen erforderlich", sBaseName, "", "")
                     Case "Component"
-                        sEmptyMatchResults = GetText("No_Components_In_Assembly", "Für diese Baugruppe " & sBaseName &
+                        sEmptyMatchResults = cad44instance.GetText("No_Components_In_Assembly", "Für diese Baugruppe " & sBaseName &
                             " sind keine Komponenten erforderlich", sBaseName, "", "")
 
                     Case "ConstElem"
-                        sEmptyMatchResults = GetText("No_ConstElems_In_Part_Assembly", "Für das Bauteil oder die Baugruppe " &
+                        sEmptyMatchResults = cad44instance.GetText("No_ConstElems_In_Part_Assembly", "Für das Bauteil oder die Baugruppe " &
                             sBaseName & " sind keine BKSe erforderlich", sBaseName, "", "")
 
                         'Check if a feature count was recorded earlier
                         Dim iReadLengthFormGeneralIni As Integer
                         ' The ini entry is keyed by the file name without its path. -1 means no
                         ' entry exists.
-                        iReadLengthFormGeneralIni = INI_ReadValue("Konstruktionselemente", _
-                            My.Computer.FileSystem.GetFileInfo(sActualFile).Name, -1, sGeneralIniFile)
+                        iReadLengthFormGeneralIni = cad44instance.INI_ReadValue("Konstruktionselemente", _
+                            My.Computer.FileSystem.GetFileInfo(sActualFile).Name, -1, cad44instance.sGeneralIniFile)
 
                         If iReadLengthFormGeneralIni > -1 Then
                             ' Document exposes no ComponentDefinition, so the access is late-bound
                             ' through CObj, which Option Strict Off allows.
                             If iReadLengthFormGeneralIni <= CObj(poDocument).ComponentDefinition.Features.Count Then
                                 'A Feature has been placed earlier
-                                sEmptyMatchResults = GetText("All_Tested_" & psKind & "s_Are_Right", _
+                                sEmptyMatchResults = cad44instance.GetText("All_Tested_" & psKind & "s_Are_Right", _
                                 "Alle bei " & sItemText & "-Test geprüften Konstruktioselemente waren korrekt", "", "", "")
                             End If
                         End If
@@ -875,15 +875,15 @@ EndConstraints:
                 End Select
             Else
 
-                sEmptyMatchResults = GetText("All_" & psKind & "s_Are_Right", sItemText & "-Test erfolgreich", "", "", "")
-                If Not isEmpty(sEndVersion) Then
-                    sDerivatedFile = DetermineDerivatedFile(GetCheckFileName(sActualFile), sDerivatedChar, "?", "_")
+                sEmptyMatchResults = cad44instance.GetText("All_" & psKind & "s_Are_Right", sItemText & "-Test erfolgreich", "", "", "")
+                If Not cad44instance.isEmpty(sEndVersion) Then
+                    sDerivatedFile = cad44instance.DetermineDerivatedFile(GetCheckFileName(sActualFile), sDerivatedChar, "?", "_")
                     sEmptyMatchResults = PreviousVersionText(sPreviousVersion, sEndVersion, sDerivatedFile, GetCheckFileName(sActualFile), iResFaultItems) & sEmptyMatchResults
                 End If
             End If
 
 
-            CAD44MessageBox(sEmptyMatchResults, 0, 0, "center", "center", 0, 0, "center", 0, "", "", "", -1, "")
+            cad44instance.CAD44MessageBox(sEmptyMatchResults, 0, 0, "center", "center", 0, 0, "center", 0, "", "", "", -1, "")
 
             Exit Sub
 
@@ -923,7 +923,7 @@ EndConstraints:
             Dim astrResOrgItem() As String
             astrResOrgItem = astrFault(iResIndex).Split(";"c)
             Dim strTest As String
-            If areEqual(psKind, "Constraint") Then
+            If cad44instance.areEqual(psKind, "Constraint") Then
                 ' Constraint identifiers must have at least three ";"-separated fields, or the
                 ' index access throws.
                 strTest = astrResOrgItem(0) & ";"
@@ -965,8 +965,8 @@ EndConstraints:
         If iVersionResCount <> 0 Then sPopup2 = sPopup2 & ItemsNotice(astrRes, iResFaultItems, "Missing", psKind) & vbNewLine
         If iVersionIndex <> 0 Then sPopup2 = sPopup2 & ItemsNotice(astrNotice, iResAdditionalItems, "Additional", psKind) & vbNewLine
 
-        If isNotEmpty(sEndVersion) And isNotEmpty(sPreviousVersion) Then
-            sDerivatedFile = DetermineDerivatedFile(sActualFile.Replace(GetWorkSpacePath(), ""), sDerivatedChar, "?", "_")
+        If cad44instance.isNotEmpty(sEndVersion) And cad44instance.isNotEmpty(sPreviousVersion) Then
+            sDerivatedFile = cad44instance.DetermineDerivatedFile(sActualFile.Replace(GetWorkSpacePath(), ""), sDerivatedChar, "?", "_")
             sPopup2 = PreviousVersionText(sPreviousVersion, sEndVersion, sDerivatedFile, GetCheckFileName(sActualFile), iResFaultItems) & sPopup2
         End If
         sPopup2 = AddDesignParameterTested(sPopup2)
@@ -977,28 +977,28 @@ EndConstraints:
 
         ' The matched list is shown only for constraints and only when at least one match was
         ' written into astrResActual.
-        If bMatchedDataShown And (areEqual(psKind, "Constraint")) Then
+        If cad44instance.bMatchedDataShown And (cad44instance.areEqual(psKind, "Constraint")) Then
             Dim sMatches As String = Join(astrResActual, "")
-            If isNotEmpty(sMatches) Then
+            If cad44instance.isNotEmpty(sMatches) Then
                 Dim sMatchesInfo As String = ItemsNotice(astrResActual, iMatchCount, "Matched", psKind) & vbNewLine
                 sMatchesInfo = AddDesignParameterTested(sMatchesInfo)
-                CAD44MessageBox(sMatchesInfo, 0, 0, "center", "center", 0, 0, "center", 0, "", "", "", -1, "")
+                cad44instance.CAD44MessageBox(sMatchesInfo, 0, 0, "center", "center", 0, 0, "center", 0, "", "", "", -1, "")
             End If
         End If
 
         ' Matching suggestions are offered only when there are both missing and additional items.
         If iResFaultItems > 0 And iResAdditionalItems > 0 Then
-            Dim sMatchingHint As String = GetText("Matching_Hint", "Es folgen Vorschläge für ein Matching", "", "", "")
-            Dim sCancel As String = GetText("Cancel", "Abbrechen", "", "", "")
+            Dim sMatchingHint As String = cad44instance.GetText("Matching_Hint", "Es folgen Vorschläge für ein Matching", "", "", "")
+            Dim sCancel As String = cad44instance.GetText("Cancel", "Abbrechen", "", "", "")
 
 
-            iAction = CAD44MessageBox(sPopup2, 0, 0, "center", "center", 0, 0, "block", 1, sMatchingHint, sCancel, "", 1, "")
+            iAction = cad44instance.CAD44MessageBox(sPopup2, 0, 0, "center", "center", 0, 0, "block", 1, sMatchingHint, sCancel, "", 1, "")
         Else
             ' "All others right" is added only when the matched items are not shown separately.
-            If Not bMatchedDataShown Then
-                sPopup2 = sPopup2 & vbNewLine & GetText("All_Others_Right", "Alle anderen sind in Ordnung", "", "", "")
+            If Not cad44instance.bMatchedDataShown Then
+                sPopup2 = sPopup2 & vbNewLine & cad44instance.GetText("All_Others_Right", "Alle anderen sind in Ordnung", "", "", "")
             End If
-            CAD44MessageBox(sPopup2, 0, 0, "center", "center", 0, 0, "center", 0, "", "", "", -1, "")
+            cad44instance.CAD44MessageBox(sPopup2, 0, 0, "center", "center", 0, 0, "center", 0, "", "", "", -1, "")
         End If
 
         'Exit sub if nothing else to be done
@@ -1011,8 +1011,8 @@ EndConstraints:
             Exit Sub
         End If
 
-        sDebugPlace = "Generate Matching Array"
-        DebugMsgBox(sDebugPlace, 3)
+        cad44instance.sDebugPlace = "Generate Matching Array"
+        cad44instance.DebugMsgBox(cad44instance.sDebugPlace, 3)
 
         Dim iRefIndex As Integer ' REF sign
         Dim iRankIndex As Integer 'sort index to rank the scoring results
@@ -1042,8 +1042,8 @@ EndConstraints:
             Next
 
             For iRefIndex = 0 To iResFaultItems - 1
-                sDebugPlace = "Determine Scores"
-                DebugMsgBox(sDebugPlace, 3)
+                cad44instance.sDebugPlace = "Determine Scores"
+                cad44instance.DebugMsgBox(cad44instance.sDebugPlace, 3)
 
                 ' Each missing item starts at ciScoringBase. One increment is added for each
                 ' differing field and for each non-empty field present in only one of the two
@@ -1058,7 +1058,7 @@ EndConstraints:
                 Dim iMinSplitIndex As Integer = Math.Min(astrTargetItem.GetUpperBound(0), astrExpItem.GetUpperBound(0))
                 For iIndex = 0 To iMinSplitIndex
 
-                    If Not areEqual(astrTargetItem(iIndex), astrExpItem(iIndex)) Then
+                    If Not cad44instance.areEqual(astrTargetItem(iIndex), astrExpItem(iIndex)) Then
 
 
                         iScore = iScore + ciScoringIncrement
@@ -1066,19 +1066,19 @@ EndConstraints:
                 Next
                 If astrExpItem.GetUpperBound(0) < astrTargetItem.GetUpperBound(0) Then
                     For iIndex = iMinSplitIndex + 1 To astrTargetItem.GetUpperBound(0)
-                        If Not isEmpty(astrTargetItem(iIndex)) Then iScore = iScore + ciScoringIncrement
+                        If Not cad44instance.isEmpty(astrTargetItem(iIndex)) Then iScore = iScore + ciScoringIncrement
                     Next
                 ElseIf astrExpItem.GetUpperBound(0) > astrTargetItem.GetUpperBound(0) Then
                     For iIndex = iMinSplitIndex + 1 To astrExpItem.GetUpperBound(0)
-                        If Not isEmpty(astrExpItem(iIndex)) Then iScore = iScore + ciScoringIncrement
+                        If Not cad44instance.isEmpty(astrExpItem(iIndex)) Then iScore = iScore + ciScoringIncrement
                     Next
                 End If
 
-                If areEqual(psKind, "Constraint") Then
+                If cad44instance.areEqual(psKind, "Constraint") Then
                     ' For Constraints A-1,B-1,C-1,D-1, A-1 might match with E-1,C-1,A-1,F-1
                     ' because only one of A-1,B-1 or B-1 should match with both item E-1 and A-1 of the second list
-                    sDebugPlace = "Handling of constraint's second and first argument"
-                    DebugMsgBox(sDebugPlace, 3)
+                    cad44instance.sDebugPlace = "Handling of constraint's second and first argument"
+                    cad44instance.DebugMsgBox(cad44instance.sDebugPlace, 3)
 
                     ' For constraints, fields 2 and 1 and then the name are adjusted by
                     ' Levenshtein thresholds, so both identifiers need at least three fields.
@@ -1086,8 +1086,8 @@ EndConstraints:
                     iScore = LevenshteinThresholdScoring(astrTargetItem(1), astrExpItem(1), iScore, ciScoringOneItemEqual, ciScoringIncrement)
 
                     'Just the name is different for constraints, but if name is equal, do not care!
-                    sDebugPlace = "Handling of constraint name"
-                    DebugMsgBox(sDebugPlace, 3)
+                    cad44instance.sDebugPlace = "Handling of constraint name"
+                    cad44instance.DebugMsgBox(cad44instance.sDebugPlace, 3)
 
                     iScore = LevenshteinThresholdScoring(astrTargetItem(0), astrExpItem(0), iScore, ciScoringNameOfConstraint, ciScoringIncrement)
                 Else
@@ -1120,8 +1120,8 @@ EndConstraints:
             Next
 
 
-            sDebugPlace = "Call Mathching Dialog"
-            DebugMsgBox(sDebugPlace, 3)
+            cad44instance.sDebugPlace = "Call Mathching Dialog"
+            cad44instance.DebugMsgBox(cad44instance.sDebugPlace, 3)
 
             Select Case psKind
                 Case "Constraint"

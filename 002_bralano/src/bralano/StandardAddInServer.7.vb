@@ -28,7 +28,7 @@ Partial Public Class StandardAddInServer
 
         If poDocument.DocumentType <> DocumentTypeEnum.kAssemblyDocumentObject Then Return True
         ' Any kind other than "Component" passes with True and checks nothing.
-        If areEqual(psKind, "Component") = False Then Return (True)
+        If cad44instance.areEqual(psKind, "Component") = False Then Return (True)
         '***Es ist eine Zusammenbauzeichnung
         sKey = GetWorkSpacePath()
         sFileCheckName = poDocument.FullFileName.Replace(sKey, "")
@@ -73,10 +73,10 @@ Partial Public Class StandardAddInServer
                     If oOcc.ReferencedDocumentDescriptor.ReferenceMissing Then
                         sErrorMessageUnusedObjects += oOcc.Name & " - " & sFile & vbNewLine
                     ElseIf isFileToCheck(oOcc.ReferencedDocumentDescriptor.ReferencedDocument) Then
-                        sFileName = GetBasicFileName(oOcc.Definition.Document.FullFileName.Replace(GetWorkSpacePath(), ""), True)
+                        sFileName = cad44instance.GetBasicFileName(oOcc.Definition.Document.FullFileName.Replace(GetWorkSpacePath(), ""), True)
                         '***Abfrage der unterbestimmten Skizzen
                         If AllSketchesDetermined(oOcc.Definition.Sketches) = False And
-                           bCheckDeterminedSketches = True And
+                           cad44instance.bCheckDeterminedSketches = True And
                            isException(sFileName, "S1") = False Then
                             sFile = sFile.Replace(sKey, "")
                             sErrorMesageDetermined += sFile & vbNewLine
@@ -85,7 +85,7 @@ Partial Public Class StandardAddInServer
 
                         '***Abfrage der nicht verwendeten Skizzen (Hidden Sketches)
                         If AllSketchesConsumed(oOcc.Definition.Sketches) = False And
-                          bCheckConsumedSketches = True And
+                          cad44instance.bCheckConsumedSketches = True And
                           isException(sFileName, "S2") = False Then
                             sFile = sFile.Replace(sKey, "")
                             sErrorMesageConsumed += sFile & vbNewLine
@@ -100,30 +100,30 @@ Partial Public Class StandardAddInServer
         Next
         ' The keys CRM, S3 and S4 are appended to sGeometryErrors, each ending with ";". The
         ' result is combined with And, so one failing ignoreCheck makes the whole check fail.
-        If isEmpty(sErrorMessageUnusedObjects) = False Then
-            sErrorCompleteMessage = GetText("Components_Refernce_Missing", "Komponentendatei fehlt: " & vbNewLine & vbNewLine & sErrorMessageUnusedObjects, sErrorMessageUnusedObjects, "", "")
+        If cad44instance.isEmpty(sErrorMessageUnusedObjects) = False Then
+            sErrorCompleteMessage = cad44instance.GetText("Components_Refernce_Missing", "Komponentendatei fehlt: " & vbNewLine & vbNewLine & sErrorMessageUnusedObjects, sErrorMessageUnusedObjects, "", "")
             sErrorCompleteMessage += vbNewLine & vbNewLine
             sGeometryErrors += "CRM;"
             ' Unlike the sketch checks, a missing component file passes True instead of a
             ' configured force flag.
             bSketchOK = bSketchOK And ignoreCheck(True, sFileCheckName, "998")
         End If
-        If isEmpty(sErrorMesageDetermined) = False Then
-            sErrorCompleteMessage += GetText("Components_With_UnderConstrained_Sketches", "Folgende Komponenten beinhalten unterbestimmte Skizzen: " & vbNewLine & vbNewLine & sErrorMesageDetermined, sErrorMesageDetermined, "", "")
+        If cad44instance.isEmpty(sErrorMesageDetermined) = False Then
+            sErrorCompleteMessage += cad44instance.GetText("Components_With_UnderConstrained_Sketches", "Folgende Komponenten beinhalten unterbestimmte Skizzen: " & vbNewLine & vbNewLine & sErrorMesageDetermined, sErrorMesageDetermined, "", "")
             sErrorCompleteMessage += vbNewLine & vbNewLine
             sGeometryErrors += "S3;"
-            bSketchOK = bSketchOK And ignoreCheck(bForceDeterminedSketches, sFileCheckName, "010")
+            bSketchOK = bSketchOK And ignoreCheck(cad44instance.bForceDeterminedSketches, sFileCheckName, "010")
         End If
-        If isEmpty(sErrorMesageConsumed) = False Then
-            sErrorCompleteMessage += GetText("Components_With_Unconsumed_Sketches", "Folgende Komponenten beinhalten nicht verwendete Skizzen: " & vbNewLine & vbNewLine & sErrorMesageConsumed, sErrorMesageConsumed, "", "")
+        If cad44instance.isEmpty(sErrorMesageConsumed) = False Then
+            sErrorCompleteMessage += cad44instance.GetText("Components_With_Unconsumed_Sketches", "Folgende Komponenten beinhalten nicht verwendete Skizzen: " & vbNewLine & vbNewLine & sErrorMesageConsumed, sErrorMesageConsumed, "", "")
             sErrorCompleteMessage += vbNewLine & vbNewLine
             sGeometryErrors += "S4;"
-            bSketchOK = bSketchOK And ignoreCheck(bForceConsumedSketches, sFileCheckName, "010")
+            bSketchOK = bSketchOK And ignoreCheck(cad44instance.bForceConsumedSketches, sFileCheckName, "010")
         End If
         ' In batch runs (pbUserCheck False) the keys and the result are still produced. Only the
         ' message is suppressed.
-        If isEmpty(sErrorCompleteMessage) = False And pbUserCheck = True Then
-            CAD44MessageBox(sErrorCompleteMessage, 0, 0, "center", "center", 0, 0, "center", 0, "", "", "", -1, "")
+        If cad44instance.isEmpty(sErrorCompleteMessage) = False And pbUserCheck = True Then
+            cad44instance.CAD44MessageBox(sErrorCompleteMessage, 0, 0, "center", "center", 0, 0, "center", 0, "", "", "", -1, "")
         End If
         Return bSketchOK
     End Function
@@ -139,7 +139,7 @@ Partial Public Class StandardAddInServer
         poDocument.DocumentType <> DocumentTypeEnum.kPartDocumentObject Then Return True
         ' Parts and assemblies both run this check, but only for the kind "ConstElem". Anything
         ' else passes with True.
-        If areEqual(psKind, "ConstElem") = False Then Return (True)
+        If cad44instance.areEqual(psKind, "ConstElem") = False Then Return (True)
 
         '===============Start With Checks===========================================================================
         '***Skizzen 
@@ -156,29 +156,29 @@ Partial Public Class StandardAddInServer
         bSketchOK = True
         sFile = poDocument.FullFileName.Replace(GetWorkSpacePath(), "")
         If isFileToCheck(poDocument) = True Then
-            sFileCheckName = GetBasicFileName(sFile, True)
-            If bCheckDeterminedSketches = True And isException(sFileCheckName, "S1") = False Then
+            sFileCheckName = cad44instance.GetBasicFileName(sFile, True)
+            If cad44instance.bCheckDeterminedSketches = True And isException(sFileCheckName, "S1") = False Then
                 '**********2.4.7 Unbestimmte Skizzen**************************************************************
                 If AllSketchesDetermined(oSketches) = False Then
                     ' The underconstrained text starts the message and the unconsumed text is
                     ' appended, so this order keeps both.
-                    sErrorMessage = GetText("Underconstrained_Sketches_Exist", "Es sind noch unterbestimmte Skizzen vorhanden." & vbNewLine & vbNewLine, "", "", "")
+                    sErrorMessage = cad44instance.GetText("Underconstrained_Sketches_Exist", "Es sind noch unterbestimmte Skizzen vorhanden." & vbNewLine & vbNewLine, "", "", "")
                     sErrorMessage += ListNotFullyDeterminedSketches(oSketches)
                     sGeometryErrors += "S1;"
-                    bSketchOK = bSketchOK And ignoreCheck(bForceDeterminedSketches, sFile, "009")
+                    bSketchOK = bSketchOK And ignoreCheck(cad44instance.bForceDeterminedSketches, sFile, "009")
                 End If
             End If
-            If bCheckConsumedSketches = True And isException(sFileCheckName, "S2") = False Then
+            If cad44instance.bCheckConsumedSketches = True And isException(sFileCheckName, "S2") = False Then
                 '**********2.4.9 unverwendete Skizzen*************************************************************
                 If AllSketchesConsumed(oSketches) = False Then
-                    sErrorMessage += GetText("Unconsumed_Sketches_Exist", "Es sind noch nicht verwendeten Skizzen vorhanden." & vbNewLine & vbNewLine, "", "", "")
+                    sErrorMessage += cad44instance.GetText("Unconsumed_Sketches_Exist", "Es sind noch nicht verwendeten Skizzen vorhanden." & vbNewLine & vbNewLine, "", "", "")
                     sErrorMessage += ListSketchesNotConsumed(oSketches) & vbNewLine
                     sGeometryErrors += "S2;"
-                    bSketchOK = bSketchOK And ignoreCheck(bForceConsumedSketches, sFile, "009")
+                    bSketchOK = bSketchOK And ignoreCheck(cad44instance.bForceConsumedSketches, sFile, "009")
                 End If
             End If
         End If
-        If isEmpty(sErrorMessage) = False And pbUserCheck = True Then CAD44MessageBox(sErrorMessage, 0, 0, "center", "center", 0, 0, "center", 0, "", "", "", -1, "")
+        If cad44instance.isEmpty(sErrorMessage) = False And pbUserCheck = True Then cad44instance.CAD44MessageBox(sErrorMessage, 0, 0, "center", "center", 0, 0, "center", 0, "", "", "", -1, "")
         Return bSketchOK
     End Function
 
@@ -198,7 +198,7 @@ Partial Public Class StandardAddInServer
         If poDocument.DocumentType <> DocumentTypeEnum.kPartDocumentObject Then Return True
 
         poDoc = poDocument
-        If areEqual(psKind, "ConstElem") = False Then Return (True)
+        If cad44instance.areEqual(psKind, "ConstElem") = False Then Return (True)
 
         '***Derivateteile
 
@@ -207,20 +207,20 @@ Partial Public Class StandardAddInServer
         bResult = True
         sFile = poDoc.FullFileName.Replace(GetWorkSpacePath(), "")
         If isFileToCheck(poDocument) = True Then
-            sFileCheckName = GetBasicFileName(sFile, True)
-            If bCheckDerivedParts = True And isException(sFileCheckName, "DP") = False Then
+            sFileCheckName = cad44instance.GetBasicFileName(sFile, True)
+            If cad44instance.bCheckDerivedParts = True And isException(sFileCheckName, "DP") = False Then
                 '**********2.5 Derivate**************************************************************************
                 If poPartComp.ReferenceComponents.DerivedPartComponents.Count <> 0 Then
-                    sErrorMessage = GetText("Derived_Parts_Exist", "Im Bauteil sind abgeleitete Komponenten vorhanden." & vbNewLine & vbNewLine, "", "", "")
+                    sErrorMessage = cad44instance.GetText("Derived_Parts_Exist", "Im Bauteil sind abgeleitete Komponenten vorhanden." & vbNewLine & vbNewLine, "", "", "")
                     For i = 1 To poPartComp.ReferenceComponents.DerivedPartComponents.Count
                         sErrorMessage += poPartComp.ReferenceComponents.DerivedPartComponents(i).Name
                     Next
                     sGeometryErrors += "DP;"
-                    bResult = bResult And ignoreCheck(bForceDerivedParts, sFile, "025")
+                    bResult = bResult And ignoreCheck(cad44instance.bForceDerivedParts, sFile, "025")
                 End If
             End If
         End If
-        If isEmpty(sErrorMessage) = False And pbUserCheck = True Then CAD44MessageBox(sErrorMessage, 0, 0, "center", "center", 0, 0, "center", 0, "", "", "", -1, "")
+        If cad44instance.isEmpty(sErrorMessage) = False And pbUserCheck = True Then cad44instance.CAD44MessageBox(sErrorMessage, 0, 0, "center", "center", 0, 0, "center", 0, "", "", "", -1, "")
         Return bResult
     End Function
     Public Function isUserConstraintName(ByVal psName As String) As Boolean
@@ -229,18 +229,18 @@ Partial Public Class StandardAddInServer
         Return (Array.IndexOf(asSystemConstraints, psName) = -1)
     End Function
     Public Sub WarningMessageUncertainGeometry(ByVal psConstraintsWithUncertainGeometry As String)
-        If isEmpty(psConstraintsWithUncertainGeometry) = True Then Exit Sub
-        psConstraintsWithUncertainGeometry = GetText("Referenced_Geometric_Objects_Might_Be_Wrong", "Bei diesen Beziehungen könnten die referenzierten geometrischen Objekt falsch sein, müssen es aber nicht:", "", "", "") & vbNewLine & vbNewLine & psConstraintsWithUncertainGeometry
+        If cad44instance.isEmpty(psConstraintsWithUncertainGeometry) = True Then Exit Sub
+        psConstraintsWithUncertainGeometry = cad44instance.GetText("Referenced_Geometric_Objects_Might_Be_Wrong", "Bei diesen Beziehungen könnten die referenzierten geometrischen Objekt falsch sein, müssen es aber nicht:", "", "", "") & vbNewLine & vbNewLine & psConstraintsWithUncertainGeometry
         ' For display the markers @1 to @3 become "*". With the default argument they are removed.
         psConstraintsWithUncertainGeometry = ReplaceUncertainGeometryMarker(psConstraintsWithUncertainGeometry, "*")
         psConstraintsWithUncertainGeometry += vbNewLine & vbNewLine
-        CAD44MessageBox(psConstraintsWithUncertainGeometry, 0, 0, "center", "center", 0, 0, "center", 0, "", "", "", -1, "")
+        cad44instance.CAD44MessageBox(psConstraintsWithUncertainGeometry, 0, 0, "center", "center", 0, 0, "center", 0, "", "", "", -1, "")
     End Sub
     Public Sub WarningMessageMatchedWorkingElements(ByVal psWorkingElementsMatching As String)
-        If isEmpty(psWorkingElementsMatching) = True Then Exit Sub
-        psWorkingElementsMatching = GetText("Matched_WorkElements_Might_Be_Wrong", "Generierte Arbeitselemente wurden trotz unterschiedlicher Nummerierung zugeordnet. Dieses kann zu Problemen führen:", "", "", "") & vbNewLine & vbNewLine & psWorkingElementsMatching
+        If cad44instance.isEmpty(psWorkingElementsMatching) = True Then Exit Sub
+        psWorkingElementsMatching = cad44instance.GetText("Matched_WorkElements_Might_Be_Wrong", "Generierte Arbeitselemente wurden trotz unterschiedlicher Nummerierung zugeordnet. Dieses kann zu Problemen führen:", "", "", "") & vbNewLine & vbNewLine & psWorkingElementsMatching
         psWorkingElementsMatching += vbNewLine & vbNewLine
-        CAD44MessageBox(psWorkingElementsMatching, 0, 0, "center", "center", 0, 0, "center", 0, "", "", "", -1, "")
+        cad44instance.CAD44MessageBox(psWorkingElementsMatching, 0, 0, "center", "center", 0, 0, "center", 0, "", "", "", -1, "")
     End Sub
     Public Function ReplaceUncertainGeometryMarker(ByVal psConstraint As String, Optional ByVal psReplaceString As String = "") As String
         ReplaceUncertainGeometryMarker = psConstraint
@@ -259,16 +259,16 @@ Partial Public Class StandardAddInServer
     Public Function SetConstraintHelpText() As String
         Dim sConstraintHelp As String
         sConstraintHelp = ""
-        sConstraintHelp += GetText("ConstraintHelp0", " ", "", "", "")
-        sConstraintHelp += GetText("ConstraintHelp1", " ", "", "", "")
-        sConstraintHelp += GetText("ConstraintHelp2", " ", "", "", "")
-        sConstraintHelp += GetText("ConstraintHelp3", " ", "", "", "")
-        sConstraintHelp += GetText("ConstraintHelp4", " ", "", "", "")
-        sConstraintHelp += GetText("ConstraintHelp5", " ", "", "", "")
-        sConstraintHelp += GetText("ConstraintHelp6", " ", "", "", "")
-        sConstraintHelp += GetText("ConstraintHelp7", " ", "", "", "")
-        sConstraintHelp += GetText("ConstraintHelp8", " ", "", "", "")
-        sConstraintHelp += GetText("ConstraintHelp9", " ", "", "", "")
+        sConstraintHelp += cad44instance.GetText("ConstraintHelp0", " ", "", "", "")
+        sConstraintHelp += cad44instance.GetText("ConstraintHelp1", " ", "", "", "")
+        sConstraintHelp += cad44instance.GetText("ConstraintHelp2", " ", "", "", "")
+        sConstraintHelp += cad44instance.GetText("ConstraintHelp3", " ", "", "", "")
+        sConstraintHelp += cad44instance.GetText("ConstraintHelp4", " ", "", "", "")
+        sConstraintHelp += cad44instance.GetText("ConstraintHelp5", " ", "", "", "")
+        sConstraintHelp += cad44instance.GetText("ConstraintHelp6", " ", "", "", "")
+        sConstraintHelp += cad44instance.GetText("ConstraintHelp7", " ", "", "", "")
+        sConstraintHelp += cad44instance.GetText("ConstraintHelp8", " ", "", "", "")
+        sConstraintHelp += cad44instance.GetText("ConstraintHelp9", " ", "", "", "")
         Return sConstraintHelp
     End Function
 
@@ -276,11 +276,11 @@ Partial Public Class StandardAddInServer
 
 #Region "Determined Sketches"
     Private Sub GetExpectedDataFromIni(ByVal psKind As String, ByVal psIniSection As String, ByRef pasCompareData() As String, ByVal psIniFile As String)
-        If bInventorReleaseSpecials = True Then
+        If cad44instance.bInventorReleaseSpecials = True Then
             ' Only sections listed as release specials get the "release:" prefix. All others are
             ' read under their plain name.
-            If Array.IndexOf(asInventorReleaseSpecials, psIniSection) > -1 Then
-                psIniSection = sInventorRelease & ":" & psIniSection
+            If Array.IndexOf(cad44instance.asInventorReleaseSpecials, psIniSection) > -1 Then
+                psIniSection = cad44instance.sInventorRelease & ":" & psIniSection
             End If
         End If
         Dim sSeries As String = String.Empty
@@ -293,9 +293,9 @@ Partial Public Class StandardAddInServer
 
         ' The section name may already carry the release prefix from above, so the same
         ' release-specific name is used for FillArray and for the Series key.
-        FillArray(psIniSection, pasCompareData, psIniFile, -1, True)
-        sSeries = INI_ReadValue(psIniSection, "Series", "None", psIniFile)
-        If areEqual(sSeries, "None") = False Then
+        cad44instance.FillArray(psIniSection, pasCompareData, psIniFile, -1, True)
+        sSeries = cad44instance.INI_ReadValue(psIniSection, "Series", "None", psIniFile)
+        If cad44instance.areEqual(sSeries, "None") = False Then
             '***serie:5;serie:5Loop % LoopCount1 % - % LoopCount2 %
             Dim asSeries() As String
             Dim i As Integer
@@ -309,7 +309,7 @@ Partial Public Class StandardAddInServer
             lCntArray = pasCompareData.GetUpperBound(0)
             iSerieIndex = lCntArray
             For i = 1 To asSeries.GetUpperBound(0)
-                If isEmpty(asSeries(i)) = False Then
+                If cad44instance.isEmpty(asSeries(i)) = False Then
                     sSeriesLoopData = asSeries(i)
                     sSeriesLoopValues = sSeriesLoopData.Split(":"c)
                     ' Each series segment has the form count:starts:template, with the starts
@@ -334,7 +334,7 @@ Partial Public Class StandardAddInServer
             Next i
             Dim iComparArraID As Integer = lCntArray
             For i = 1 To asSeries.GetUpperBound(0)
-                If isEmpty(asSeries(i)) = False Then
+                If cad44instance.isEmpty(asSeries(i)) = False Then
                     sSeriesLoopData = asSeries(i)
                     sSeriesLoopValues = sSeriesLoopData.Split(":"c)
                     sSeriesLoopLoops = sSeriesLoopValues(1).Split("$"c)
@@ -427,7 +427,7 @@ Partial Public Class StandardAddInServer
 
         ''Check if doc type PartDocumentObject
         If m_inventorApplication.ActiveDocumentType <> DocumentTypeEnum.kPartDocumentObject Then
-            CAD44MessageBox("Only Parts handled", 0, 0, "center", "center", 0, 0, "center", 0, "", "", "", -1, "")
+            cad44instance.CAD44MessageBox("Only Parts handled", 0, 0, "center", "center", 0, 0, "center", 0, "", "", "", -1, "")
             Exit Sub
         End If
 
@@ -436,7 +436,7 @@ Partial Public Class StandardAddInServer
         ' An empty part is recognised only when both corners are exactly at the origin. The
         ' comparison uses no tolerance.
         If isZeroPoint(poTightBounaryBox.MinPoint) = True And isZeroPoint(poTightBounaryBox.MaxPoint) = True Then
-            CAD44MessageBox(GetText("No_Body", "Kein Körper vorhanden", "", "", ""), 0, 0, "center", "center", 0, 0, "center", 0, "", "", "", -1, "")
+            cad44instance.CAD44MessageBox(cad44instance.GetText("No_Body", "Kein Körper vorhanden", "", "", ""), 0, 0, "center", "center", 0, 0, "center", 0, "", "", "", -1, "")
         Else
             DrawBox(poTightBounaryBox.MinPoint, poTightBounaryBox.MaxPoint)
         End If
@@ -572,15 +572,15 @@ Partial Public Class StandardAddInServer
 
         If pbUserCheck = False Then Exit Sub
         If belongsToLastWrongBoundingBox() = True Then
-            Dim p1 As Point = ReadPoint(INI_ReadValue("LastWrongBoundingBox", "BegrenzungspunktA", "None", sUserIniFile))
-            Dim p2 As Point = ReadPoint(INI_ReadValue("LastWrongBoundingBox", "BegrenzungspunktB", "None", sUserIniFile))
+            Dim p1 As Point = ReadPoint(cad44instance.INI_ReadValue("LastWrongBoundingBox", "BegrenzungspunktA", "None", cad44instance.sUserIniFile))
+            Dim p2 As Point = ReadPoint(cad44instance.INI_ReadValue("LastWrongBoundingBox", "BegrenzungspunktB", "None", cad44instance.sUserIniFile))
             ' Missing or unreadable points both come back as the origin, so they end up in the
             ' no-volume message rather than in DrawBox.
             If p1.X - p2.X = 0 Or p1.Y - p2.Y = 0 Or p1.Z - p2.Z = 0 Then
-                CAD44MessageBox(GetText("No_Bounding_Box_Text", "Check44 hat festgestellt das Ausmaße oder Lage des Bauteils nicht korrekt sind. Das Bauteil hat keine Volumen.", "", "", ""), 0, 0, "bottom", "right", 0, 0, "center", 0, "", "", "", -1, "")
+                cad44instance.CAD44MessageBox(cad44instance.GetText("No_Bounding_Box_Text", "Check44 hat festgestellt das Ausmaße oder Lage des Bauteils nicht korrekt sind. Das Bauteil hat keine Volumen.", "", "", ""), 0, 0, "bottom", "right", 0, 0, "center", 0, "", "", "", -1, "")
             Else
                 DrawBox(p1, p2)
-                CAD44MessageBox(GetText("Bounding_Box_Text", "Check44 hat festgestellt das Ausmaße oder Lage des Bauteils nicht korrekt sind. Der grüne Kasten gibt die korrekten Ausmaße und die richtige Lage aus", "", "", ""), 0, 0, "bottom", "right", 0, 0, "center", 0, "", "", "", -1, "")
+                cad44instance.CAD44MessageBox(cad44instance.GetText("Bounding_Box_Text", "Check44 hat festgestellt das Ausmaße oder Lage des Bauteils nicht korrekt sind. Der grüne Kasten gibt die korrekten Ausmaße und die richtige Lage aus", "", "", ""), 0, 0, "bottom", "right", 0, 0, "center", 0, "", "", "", -1, "")
             End If
 
         End If
@@ -590,12 +590,12 @@ Partial Public Class StandardAddInServer
         Dim sDocFullName As String
         Dim sFile As String
         sDocFullName = m_inventorApplication.ActiveDocument.FullFileName
-        sFile = INI_ReadValue("LastWrongBoundingBox", "File", "None", sUserIniFile)
-        If areEqual(sFile, "None") = True Then Return False
+        sFile = cad44instance.INI_ReadValue("LastWrongBoundingBox", "File", "None", cad44instance.sUserIniFile)
+        If cad44instance.areEqual(sFile, "None") = True Then Return False
         ' Both sides are compared in lower case, and the INI entry must hold the path relative to
         ' the workspace.
         sDocFullName = sDocFullName.ToLower.Replace(GetWorkSpacePath.ToLower, "")
-        Return areEqual(sFile.ToLower, sDocFullName.ToLower)
+        Return cad44instance.areEqual(sFile.ToLower, sDocFullName.ToLower)
     End Function
     Public Function ReadPoint(ByVal psPoint As String) As Point
         Dim p1 As Point
@@ -606,7 +606,7 @@ Partial Public Class StandardAddInServer
         p1.X = 0
         p1.Y = 0
         p1.Z = 0
-        If isEmpty(psPoint) = True Then Return p1
+        If cad44instance.isEmpty(psPoint) = True Then Return p1
         ''(10,5|10,5|10,5)
         Try
             ' The outer characters are removed without checking that they are brackets. A
@@ -659,11 +659,11 @@ Partial Public Class StandardAddInServer
         Dim asFiles() As String
 
         '***Sicherheitsabfrage
-        If bAdminMode = False Then
-            CAD44MessageBox(GetText("Only_Admin_Mode", "Diese Funktion steht nur im Admin-Mode zur Verfügung", "", "", ""), 0, 0, "center", "center", 0, 0, "center", 0, "", "", "", -1, "")
+        If cad44instance.bAdminMode = False Then
+            cad44instance.CAD44MessageBox(cad44instance.GetText("Only_Admin_Mode", "Diese Funktion steht nur im Admin-Mode zur Verfügung", "", "", ""), 0, 0, "center", "center", 0, 0, "center", 0, "", "", "", -1, "")
             Exit Sub
         End If
-        lUserMessage = CAD44MessageBox(GetText("Save_Construction_Data_", "Sollen die Elementdaten gesichert werden.", "", "", ""), 0, 0, "center", "center", 0, 0, "center", MsgBoxStyle.YesNoCancel, "", "", "", -1, "")
+        lUserMessage = cad44instance.CAD44MessageBox(cad44instance.GetText("Save_Construction_Data_", "Sollen die Elementdaten gesichert werden.", "", "", ""), 0, 0, "center", "center", 0, 0, "center", MsgBoxStyle.YesNoCancel, "", "", "", -1, "")
         ' A result of 1 keeps the element data and 2 discards it. Any other result cancels, so the
         ' conversion never runs without an explicit choice.
         If lUserMessage = 1 Then
@@ -685,7 +685,7 @@ Partial Public Class StandardAddInServer
                 OpenCloseDoc(sImportedFileName)
                 ' After each opened file its path is written to the log, so the log always names
                 ' the last file that finished.
-                INI_WriteValue("LOG", "LastConvertedFile", sImportedFileName, sCAD44ErrorLogfile)
+                cad44instance.INI_WriteValue("LOG", "LastConvertedFile", sImportedFileName, cad44instance.sCAD44ErrorLogfile)
             End If
         Next
         'Then assemblies
@@ -705,14 +705,14 @@ Partial Public Class StandardAddInServer
             If (asFiles(ii) Is Nothing) = False Then
                 If (isFileToConvert(asFiles(ii)) = True) Then
                     OpenCloseDoc(asFiles(ii))
-                    INI_WriteValue("LOG", "LastConvertedFile", asFiles(ii), sCAD44ErrorLogfile)
+                    cad44instance.INI_WriteValue("LOG", "LastConvertedFile", asFiles(ii), cad44instance.sCAD44ErrorLogfile)
                 End If
             End If
         Next
 
         bConvertFileRunning = False
 
-        CAD44MessageBox(GetText("Action_Successfully", "Befehl erfolgreich ausgeführt", "", "", ""), 0, 0, "center", "center", 0, 0, "center", 0, "", "", "", -1, "")
+        cad44instance.CAD44MessageBox(cad44instance.GetText("Action_Successfully", "Befehl erfolgreich ausgeführt", "", "", ""), 0, 0, "center", "center", 0, 0, "center", 0, "", "", "", -1, "")
 
     End Sub
 

@@ -67,6 +67,8 @@ Namespace bralano
 
         ' Inventor application object.
         Private m_inventorApplication As Inventor.Application
+        ' ALTEREL-Instanz, die New() anlegt; alle Teile der Klasse erreichen ALTEREL über sie.
+        Private cad44instance As ALTEREL.ALTEREL
 
         Private m_ClientID As String
         Private m_AppEvents As Inventor.ApplicationEvents

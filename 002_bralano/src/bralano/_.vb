@@ -18,17 +18,17 @@ Partial Public Class _
     ''' mismatch.
     ''' </summary>
     Sub NewComponentTab(ByRef MatchingDialog As MatchingComponentsDialog, psAdditionalComponent As String, psMissingComponent As String, piScore As Integer, Optional psMessage As String = "")
-        sDebugProcedure = "NewComponentTab"
-        sDebugPlace = "Start NewComponentTab"
-        DebugMsgBox(sDebugPlace, 3)
+        cad44instance.sDebugProcedure = "NewComponentTab"
+        cad44instance.sDebugPlace = "Start NewComponentTab"
+        cad44instance.DebugMsgBox(cad44instance.sDebugPlace, 3)
         'Controls
-        sDebugPlace = "Initialize Controls"
-        DebugMsgBox(sDebugPlace, 3)
+        cad44instance.sDebugPlace = "Initialize Controls"
+        cad44instance.DebugMsgBox(cad44instance.sDebugPlace, 3)
         Dim ComponentTab As New TabPage()
         Dim ComponentControl As New ComponentUserControl()
         'Init variable
-        sDebugPlace = "Initialize variables"
-        DebugMsgBox(sDebugPlace, 3)
+        cad44instance.sDebugPlace = "Initialize variables"
+        cad44instance.DebugMsgBox(cad44instance.sDebugPlace, 3)
         Dim asValueComponent As String() = psAdditionalComponent.Split(New Char() {";"c})
         Dim asExpectedComponent As String() = psMissingComponent.Split(New Char() {";"c})
         ' Number of positions present in both field lists. For example, actual "a;b;c" (upper
@@ -42,14 +42,14 @@ Partial Public Class _
         Dim iIndexComponentProperty As Integer
         Dim sActualValue As String
         Dim sExpectedValue As String
-        sDebugPlace = "Start Loop"
-        DebugMsgBox(sDebugPlace, 3)
+        cad44instance.sDebugPlace = "Start Loop"
+        cad44instance.DebugMsgBox(cad44instance.sDebugPlace, 3)
         ' Always five properties, in this order: name, type, grounding, flexible, adaptive.
         ' Positions beyond both lists get empty strings, so a missing field shows as "No" or as an
         ' unchecked box.
         For iIndexComponentProperty = 0 To 4
-            sDebugPlace = "Set loop variables"
-            DebugMsgBox(sDebugPlace & " - " & CStr(iIndexComponentProperty), 3)
+            cad44instance.sDebugPlace = "Set loop variables"
+            cad44instance.DebugMsgBox(cad44instance.sDebugPlace & " - " & CStr(iIndexComponentProperty), 3)
             If iIndexComponentProperty < iPropertiesCounter Then
                 sExpectedValue = asExpectedComponent(iIndexComponentProperty)
                 sActualValue = asValueComponent(iIndexComponentProperty)
@@ -66,39 +66,39 @@ Partial Public Class _
                 sActualValue = ""
             End If
 
-            sDebugPlace = "Select"
-            DebugMsgBox(sDebugPlace & " - " & CStr(iIndexComponentProperty), 3)
+            cad44instance.sDebugPlace = "Select"
+            cad44instance.DebugMsgBox(cad44instance.sDebugPlace & " - " & CStr(iIndexComponentProperty), 3)
             Select Case iIndexComponentProperty
                 Case 0
-                    If Not areEqual(sActualValue, sExpectedValue) Then
-                        ComponentControl.ValueNameLabel.ForeColor = colStop
-                        ComponentControl.ExpectedNameLabel.ForeColor = colGo
+                    If Not cad44instance.areEqual(sActualValue, sExpectedValue) Then
+                        ComponentControl.ValueNameLabel.ForeColor = cad44instance.colStop
+                        ComponentControl.ExpectedNameLabel.ForeColor = cad44instance.colGo
                         ComponentControl.ExpectedNameLabel.Visible = True
-                        ComponentControl.ExpectedNameLabel.Text = PrettifyComponent(sExpectedValue, True, "", False)
+                        ComponentControl.ExpectedNameLabel.Text = cad44instance.PrettifyComponent(sExpectedValue, True, "", False)
                     End If
-                    ComponentControl.ValueNameLabel.Text = PrettifyComponent(sActualValue, True, "", True)
+                    ComponentControl.ValueNameLabel.Text = cad44instance.PrettifyComponent(sActualValue, True, "", True)
                 Case 1
-                    If Not areEqual(sActualValue, sExpectedValue) Then
-                        ComponentControl.ValueTypeLabel.ForeColor = colStop
-                        ComponentControl.ExpectedTypeLabel.ForeColor = colGo
+                    If Not cad44instance.areEqual(sActualValue, sExpectedValue) Then
+                        ComponentControl.ValueTypeLabel.ForeColor = cad44instance.colStop
+                        ComponentControl.ExpectedTypeLabel.ForeColor = cad44instance.colGo
                         ComponentControl.ExpectedTypeLabel.Visible = True
-                        ComponentControl.ExpectedTypeLabel.Text = GetText(sExpectedValue, sExpectedValue, "", "", "")
+                        ComponentControl.ExpectedTypeLabel.Text = cad44instance.GetText(sExpectedValue, sExpectedValue, "", "", "")
                     End If
-                    ComponentControl.ValueTypeLabel.Text = GetText(sActualValue, sActualValue, "", "", "")
+                    ComponentControl.ValueTypeLabel.Text = cad44instance.GetText(sActualValue, sActualValue, "", "", "")
                 Case 2
-                    If Not areEqual(sActualValue, sExpectedValue) Then
-                        ComponentControl.ValueFixedLabel.ForeColor = colStop
-                        ComponentControl.ExpectedFixedLabel.ForeColor = colGo
+                    If Not cad44instance.areEqual(sActualValue, sExpectedValue) Then
+                        ComponentControl.ValueFixedLabel.ForeColor = cad44instance.colStop
+                        ComponentControl.ExpectedFixedLabel.ForeColor = cad44instance.colGo
                         ComponentControl.ExpectedFixedLabel.Visible = True
-                        If isEmpty(sExpectedValue) Then
-                            ComponentControl.ExpectedFixedLabel.Text = GetText("No", "Nein", "", "", "")
+                        If cad44instance.isEmpty(sExpectedValue) Then
+                            ComponentControl.ExpectedFixedLabel.Text = cad44instance.GetText("No", "Nein", "", "", "")
                         Else
                             ' Expected grounding may list several ":"-separated targets in the
                             ' form "x@target". Only the part after "@" is shown.
                             Dim asExpectedGrounding As String() = sExpectedValue.Split(":"c)
                             ComponentControl.ExpectedFixedLabel.Text = ""
                             For i = 0 To asExpectedGrounding.GetUpperBound(0)
-                                If isNotEmpty(asExpectedGrounding(i)) Then
+                                If cad44instance.isNotEmpty(asExpectedGrounding(i)) Then
                                     Dim asExpectedGroundingTo As String() = asExpectedGrounding(i).Split("@"c)
                                     If asExpectedGroundingTo.GetUpperBound(0) > 0 Then
                                         If (i > 0) Then
@@ -110,48 +110,48 @@ Partial Public Class _
                             Next
                         End If
                     End If
-                    If isEmpty(sActualValue) Then
-                        ComponentControl.ValueFixedLabel.Text = GetText("No", "Nein", "", "", "")
+                    If cad44instance.isEmpty(sActualValue) Then
+                        ComponentControl.ValueFixedLabel.Text = cad44instance.GetText("No", "Nein", "", "", "")
                     Else
                         Dim asActualGrounding As String() = sActualValue.Split("@"c)
                         If asActualGrounding.GetUpperBound(0) > 0 Then
-                            ComponentControl.ValueFixedLabel.Text = GetText("Grounded_TO", "an " & asActualGrounding.GetValue(1), asActualGrounding.GetValue(1), "", "")
+                            ComponentControl.ValueFixedLabel.Text = cad44instance.GetText("Grounded_TO", "an " & asActualGrounding.GetValue(1), asActualGrounding.GetValue(1), "", "")
                         End If
                     End If
                 Case 3
                     ' "SomeTimesFlexible" accepts either state, so no mismatch is marked and the
                     ' expected box stays hidden.
-                    If Not areEqual(sActualValue, sExpectedValue) And Not areEqual(sExpectedValue, "SomeTimesFlexible") Then
-                        ComponentControl.ValueFlexibleCheckBox.ForeColor = colStop
-                        ComponentControl.ValueFlexibleCheckBox.BackColor = colStop
-                        ComponentControl.ExpectedFlexibleCheckBox.ForeColor = colGo
+                    If Not cad44instance.areEqual(sActualValue, sExpectedValue) And Not cad44instance.areEqual(sExpectedValue, "SomeTimesFlexible") Then
+                        ComponentControl.ValueFlexibleCheckBox.ForeColor = cad44instance.colStop
+                        ComponentControl.ValueFlexibleCheckBox.BackColor = cad44instance.colStop
+                        ComponentControl.ExpectedFlexibleCheckBox.ForeColor = cad44instance.colGo
                         ComponentControl.ExpectedFlexibleCheckBox.Visible = True
                         ' Any non-empty value counts as checked.
-                        If isEmpty(sExpectedValue) Then
+                        If cad44instance.isEmpty(sExpectedValue) Then
                             ComponentControl.ExpectedFlexibleCheckBox.Checked = False
                         Else
                             ComponentControl.ExpectedFlexibleCheckBox.Checked = True
                         End If
                     End If
-                    If isEmpty(sActualValue) Then
+                    If cad44instance.isEmpty(sActualValue) Then
                         ComponentControl.ValueFlexibleCheckBox.Checked = False
                     Else
                         ComponentControl.ValueFlexibleCheckBox.Checked = True
                     End If
                 Case 4
-                    If Not areEqual(sActualValue, sExpectedValue) Then
-                        ComponentControl.ValueAdaptiveCheckBox.ForeColor = colStop
-                        ComponentControl.ValueAdaptiveCheckBox.BackColor = colStop
-                        ComponentControl.ExpectedAdaptiveCheckBox.ForeColor = colGo
+                    If Not cad44instance.areEqual(sActualValue, sExpectedValue) Then
+                        ComponentControl.ValueAdaptiveCheckBox.ForeColor = cad44instance.colStop
+                        ComponentControl.ValueAdaptiveCheckBox.BackColor = cad44instance.colStop
+                        ComponentControl.ExpectedAdaptiveCheckBox.ForeColor = cad44instance.colGo
                         ComponentControl.ExpectedAdaptiveCheckBox.Visible = True
                         ComponentControl.ExpectedAdaptiveCheckBox.Visible = True
-                        If isEmpty(sExpectedValue) Then
+                        If cad44instance.isEmpty(sExpectedValue) Then
                             ComponentControl.ExpectedAdaptiveCheckBox.Checked = False
                         Else
                             ComponentControl.ExpectedAdaptiveCheckBox.Checked = True
                         End If
                     End If
-                    If isEmpty(sActualValue) Then
+                    If cad44instance.isEmpty(sActualValue) Then
                         ComponentControl.ValueAdaptiveCheckBox.Checked = False
                     Else
                         ComponentControl.ValueAdaptiveCheckBox.Checked = True
@@ -162,12 +162,12 @@ Partial Public Class _
         ' Score -1 marks a plain property view. Otherwise tabs are numbered from the current
         ' count, e.g. with two tabs present the new one reads "Alternative 3".
         If piScore = -1 Then
-            ComponentTab.Text = GetText("Component_Properties", "Komponenteneigenschaften", "", "", "")
+            ComponentTab.Text = cad44instance.GetText("Component_Properties", "Komponenteneigenschaften", "", "", "")
         Else
-            ComponentTab.Text = GetText("Alternative", "Alternative ", "", "", "") & (MatchingDialog.ComponentTabControl.TabPages.Count + 1)
+            ComponentTab.Text = cad44instance.GetText("Alternative", "Alternative ", "", "", "") & (MatchingDialog.ComponentTabControl.TabPages.Count + 1)
         End If
 
-        If Not isEmpty(psMessage) Then
+        If Not cad44instance.isEmpty(psMessage) Then
             ComponentControl.ComponentErrorLabel.Visible = True
             ComponentControl.ComponentErrorLabel.Text = psMessage
         End If
@@ -185,14 +185,14 @@ Partial Public Class _
     ) As String
         Dim sNotice As String = ""
         ' The header key is built from type and kind, e.g. "Additional_Component".
-        sNotice = GetText(psType & "_" & psKind, psType & "_" & psKind, "", "", "") & vbNewLine & vbNewLine
+        sNotice = cad44instance.GetText(psType & "_" & psKind, psType & "_" & psKind, "", "", "") & vbNewLine & vbNewLine
         ' Additional and double items come from the student's file and are written with user
         ' casing.
-        Dim bUserInput As Boolean = areEqual(psType, "Additional") Or areEqual(psType, "Double")
+        Dim bUserInput As Boolean = cad44instance.areEqual(psType, "Additional") Or cad44instance.areEqual(psType, "Double")
         ' piUptoIndex is a count and must not exceed the array length. An unknown kind skips every
         ' item but keeps the header.
         For i = 0 To piUptoIndex - 1
-            If Not isEmpty(pasItems(i)) Then    'addedd to avoid empty strings
+            If Not cad44instance.isEmpty(pasItems(i)) Then    'addedd to avoid empty strings
                 Select Case psKind
                     Case "Constraint"
                         sNotice &= WriteConstraint(pasItems(i), , bUserInput)
@@ -211,12 +211,12 @@ Partial Public Class _
     End Function
 
     Function WriteComponent(psComponent As String, Optional pbUserInput As Boolean = False) As String
-        If isEmpty(psComponent) Then
+        If cad44instance.isEmpty(psComponent) Then
             Return ""
         Else
             Dim asComponent As String() = psComponent.Split(";")
             ' Non-empty input needs at least name;type, otherwise the second field does not exist.
-            Return PrettifyComponent(asComponent(0), True, "", pbUserInput) & " (" & GetText(asComponent(1), asComponent(1), "", "", "") & ")" & vbNewLine
+            Return cad44instance.PrettifyComponent(asComponent(0), True, "", pbUserInput) & " (" & cad44instance.GetText(asComponent(1), asComponent(1), "", "", "") & ")" & vbNewLine
         End If
     End Function
 
@@ -232,12 +232,12 @@ Partial Public Class _
 
         Dim sPrettyConstraint As String
         If pbUserInput Then
-            sPrettyConstraint = CapitalizeString(LowerToUser(asAtoms(0))) & vbNewLine
+            sPrettyConstraint = cad44instance.CapitalizeString(cad44instance.LowerToUser(asAtoms(0))) & vbNewLine
         Else
             ' Compared case-insensitively and used unchanged, because ProperCase would turn "BKS
             ' zu BKS" into "Bks Zu Bks".
-            If areEqual(asAtoms(0).ToLower, GetText("BKS2BKS", "BKS zu BKS", "", "", "").ToLower) Then
-                sPrettyConstraint = GetText("BKS2BKS", "BKS zu BKS", "", "", "") & vbNewLine
+            If cad44instance.areEqual(asAtoms(0).ToLower, cad44instance.GetText("BKS2BKS", "BKS zu BKS", "", "", "").ToLower) Then
+                sPrettyConstraint = cad44instance.GetText("BKS2BKS", "BKS zu BKS", "", "", "") & vbNewLine
             Else
                 sPrettyConstraint = StrConv(asAtoms(0), VbStrConv.ProperCase) & vbNewLine
             End If
@@ -245,48 +245,48 @@ Partial Public Class _
 
         Dim sFirstComponent As String = ""
         Dim sSecondComponent As String = ""
-        sFirstComponent = GetText("First_Component", "1. Komponente", "", "", "") & ": " & PrettifyComponent(asAtoms(1), True, psUncertainGeometryMarker, pbUserInput) & vbNewLine
-        sSecondComponent = GetText("Second_Component", "2. Komponente", "", "", "") & ": " & PrettifyComponent(asAtoms(2), True, psUncertainGeometryMarker, pbUserInput) & vbNewLine
+        sFirstComponent = cad44instance.GetText("First_Component", "1. Komponente", "", "", "") & ": " & cad44instance.PrettifyComponent(asAtoms(1), True, psUncertainGeometryMarker, pbUserInput) & vbNewLine
+        sSecondComponent = cad44instance.GetText("Second_Component", "2. Komponente", "", "", "") & ": " & cad44instance.PrettifyComponent(asAtoms(2), True, psUncertainGeometryMarker, pbUserInput) & vbNewLine
         sPrettyConstraint &= "   " & sFirstComponent & "   " & sSecondComponent & vbNewLine
         Return sPrettyConstraint
     End Function
 
     Function WriteConstElem(psConstElem As String, Optional pbUserInput As Boolean = False) As String
-        sDebugProcedure = "WriteConstElem"
+        cad44instance.sDebugProcedure = "WriteConstElem"
 
-        If isEmpty(psConstElem) Then
+        If cad44instance.isEmpty(psConstElem) Then
             Return ""
         End If
 
         Dim asConstElem As String() = psConstElem.Split(";")
-        Dim sPrettyConstElem As String = PrettifyComponent(asConstElem(0), True, "", pbUserInput)
+        Dim sPrettyConstElem As String = cad44instance.PrettifyComponent(asConstElem(0), True, "", pbUserInput)
 
-        If pbUserInput Then sPrettyConstElem = LowerToUser(sPrettyConstElem) Else sPrettyConstElem = ComponentToUpper(sPrettyConstElem, "?")
+        If pbUserInput Then sPrettyConstElem = cad44instance.LowerToUser(sPrettyConstElem) Else sPrettyConstElem = cad44instance.ComponentToUpper(sPrettyConstElem, "?")
 
         ' The field count selects the format. Two fields give a name only, three give name plus
         ' type, and otherwise the element is a coordinate system.
         If asConstElem.GetUpperBound(0) = 1 Then
             Dim asConstElemAtom As String() = sPrettyConstElem.Split(" ")
-            If pbUserInput Then asConstElemAtom(0) = LowerToUser(asConstElemAtom(0)) Else asConstElemAtom(0) = ComponentToUpper(asConstElemAtom(0), "?")
+            If pbUserInput Then asConstElemAtom(0) = cad44instance.LowerToUser(asConstElemAtom(0)) Else asConstElemAtom(0) = cad44instance.ComponentToUpper(asConstElemAtom(0), "?")
             sPrettyConstElem = Join(asConstElemAtom, " ") & vbNewLine
         ElseIf asConstElem.GetUpperBound(0) = 2 Then
             If asConstElem(1).StartsWith("arbeits") Then
                 ' The fallback text capitalizes the first letter, e.g. "arbeitsebene" becomes
                 ' "Arbeitsebene".
-                sPrettyConstElem &= " [" & GetText(asConstElem(1), Strings.Left(asConstElem(1), 1).ToUpper & Mid(asConstElem(1), 2), "", "", "") & "]" & vbNewLine
+                sPrettyConstElem &= " [" & cad44instance.GetText(asConstElem(1), Strings.Left(asConstElem(1), 1).ToUpper & Mid(asConstElem(1), 2), "", "", "") & "]" & vbNewLine
             Else
                 ' For user input, the prettified form is discarded and the raw name is recased
                 ' instead.
-                If pbUserInput Then sPrettyConstElem = LowerToUser(asConstElem(0))
+                If pbUserInput Then sPrettyConstElem = cad44instance.LowerToUser(asConstElem(0))
 
-                If areEqual(asConstElem(1), "ReferenceFeature") Then
+                If cad44instance.areEqual(asConstElem(1), "ReferenceFeature") Then
                     ' All three separators are mapped to ":" so that one Split yields the parts.
                     ' At least one separator must be present, or index 1 does not exist.
                     sPrettyConstElem = sPrettyConstElem.Replace("::", ":")
                     sPrettyConstElem = sPrettyConstElem.Replace(">>", ":")
                     sPrettyConstElem = sPrettyConstElem.Replace("##", ":")
                     Dim asRefFeat() As String = sPrettyConstElem.Split(":")
-                    If pbUserInput Then asRefFeat(1) = " " & LowerToUser(asRefFeat(1)) Else asRefFeat(1) = " " & ComponentToUpper(asRefFeat(1), "?")
+                    If pbUserInput Then asRefFeat(1) = " " & cad44instance.LowerToUser(asRefFeat(1)) Else asRefFeat(1) = " " & cad44instance.ComponentToUpper(asRefFeat(1), "?")
                     sPrettyConstElem = Join(asRefFeat, ":")
                 End If
                 Dim sFeatureWithElem As String = ""
@@ -299,16 +299,16 @@ Partial Public Class _
                     Case Else
                         sFeatureWithElem = "Feature_With_Name"
                 End Select
-                sPrettyConstElem = GetText(sFeatureWithElem, GetText(asConstElem(1), asConstElem(1), "", "", "") & " mit ", GetText(asConstElem(1), asConstElem(1), "", "", ""), "", "") & sPrettyConstElem & vbNewLine
+                sPrettyConstElem = cad44instance.GetText(sFeatureWithElem, cad44instance.GetText(asConstElem(1), asConstElem(1), "", "", "") & " mit ", cad44instance.GetText(asConstElem(1), asConstElem(1), "", "", ""), "", "") & sPrettyConstElem & vbNewLine
             End If
         Else
             ' This branch reads fields 1 to 6, so it expects seven fields: name, origin x|y|z and
             ' three rotation angles.
-            sPrettyConstElem &= vbNewLine & "    " & GetText("BKS_Origin", "Ursprung", "", "", "") & ": "
+            sPrettyConstElem &= vbNewLine & "    " & cad44instance.GetText("BKS_Origin", "Ursprung", "", "", "") & ": "
             sPrettyConstElem &= "(" & asConstElem(1) & "|"
             sPrettyConstElem &= asConstElem(2) & "|"
             sPrettyConstElem &= asConstElem(3) & ")" & vbNewLine
-            sPrettyConstElem &= "    " & GetText("Rotation_Angle_Set", "Drehwinkel-Satz", "", "", "") & ": "
+            sPrettyConstElem &= "    " & cad44instance.GetText("Rotation_Angle_Set", "Drehwinkel-Satz", "", "", "") & ": "
             sPrettyConstElem &= "[" & asConstElem(4) & "|"
             sPrettyConstElem &= asConstElem(5) & "|"
             sPrettyConstElem &= asConstElem(6) & "]" & vbNewLine
@@ -324,27 +324,27 @@ Partial Public Class _
         paiScoringIndices As Integer(),
         pbLastMatchingDialog As Boolean
     )
-        sDebugProcedure = "MatchConstElem"
+        cad44instance.sDebugProcedure = "MatchConstElem"
         Dim frmConstElem As New MatchingConstElemsDialog
         Dim iCheckingIndex As Integer
         For iCheckingIndex = 0 To piMissingConstEleme - 1
             ' Keeps candidates with at most iMatchingThreshold differences. Scores and indices are
             ' parallel arrays; each index points into pasMissingConstEleme.
-            If paiScoringConstEleme(iCheckingIndex) < (iMatchingThreshold + 1) Then
+            If paiScoringConstEleme(iCheckingIndex) < (cad44instance.iMatchingThreshold + 1) Then
                 NewConstElemTab(frmConstElem, psAdditionalConstEleme, pasMissingConstEleme(paiScoringIndices(iCheckingIndex)), paiScoringConstEleme(iCheckingIndex), "")
             End If
         Next
         ' No candidate qualified, so a single tab is built with the element on both sides, score
         ' -1 and an explanatory message.
         If frmConstElem.ConstElemsTabControl.TabPages.Count = 0 Then
-            NewConstElemTab(frmConstElem, psAdditionalConstEleme, psAdditionalConstEleme, -1, GetText("No_Near_ConstElem", "Es wurde keine matchendes Konstruktionselement mit weniger als " & (iMatchingThreshold + 1) & " Unterschieden gefunden.", (iMatchingThreshold + 1), "", ""))
+            NewConstElemTab(frmConstElem, psAdditionalConstEleme, psAdditionalConstEleme, -1, cad44instance.GetText("No_Near_ConstElem", "Es wurde keine matchendes Konstruktionselement mit weniger als " & (cad44instance.iMatchingThreshold + 1) & " Unterschieden gefunden.", (cad44instance.iMatchingThreshold + 1), "", ""))
         End If
         frmConstElem.Icon = iconCConstElemsmall
-        frmConstElem.Text = GetText("Title_ConstElem_Matching", "Hinweise zur Fehlerbehebung bei Konstruktionselementen", "", "", "")
+        frmConstElem.Text = cad44instance.GetText("Title_ConstElem_Matching", "Hinweise zur Fehlerbehebung bei Konstruktionselementen", "", "", "")
 
         ' In the last dialog of a run there is nothing to cancel, so only the exit button remains.
         If pbLastMatchingDialog Then
-            frmConstElem.ExitButton.Text = GetText("CloseLabel", "Beenden", "", "", "")
+            frmConstElem.ExitButton.Text = cad44instance.GetText("CloseLabel", "Beenden", "", "", "")
             frmConstElem.CancelCheckButton.Visible = False
         End If
 
@@ -362,7 +362,7 @@ Partial Public Class _
         Optional pbUserCheck As Boolean = True
     ) As Boolean
         'Returns false if the Expected data could not be determined for example if current file not belongs to course data
-        sDebugProcedure = "GetExpectedData"
+        cad44instance.sDebugProcedure = "GetExpectedData"
 
 
         Dim sActualShortFileName As String
@@ -372,37 +372,37 @@ Partial Public Class _
         Dim sWorkSpacePath As String
 
 
-        sDebugPlace = "Start GetExpectedData"
-        DebugMsgBox(sDebugPlace, 3)
+        cad44instance.sDebugPlace = "Start GetExpectedData"
+        cad44instance.DebugMsgBox(cad44instance.sDebugPlace, 3)
         ' An unsaved document has no file name, so nothing can be looked up.
-        If isEmpty(psActualFile) Then
+        If cad44instance.isEmpty(psActualFile) Then
             If pbUserCheck Then
-                CAD44MessageBox(GetText("Please_Save_First_Then_Check", "Vor der Überprüfung bitte die Datei speichern", "", "", ""), 0, 0, "center", "center", 0, 0, "center", 0, "", "", "", -1, "")
+                cad44instance.CAD44MessageBox(cad44instance.GetText("Please_Save_First_Then_Check", "Vor der Überprüfung bitte die Datei speichern", "", "", ""), 0, 0, "center", "center", 0, 0, "center", 0, "", "", "", -1, "")
             End If
             Return False
         End If
 
-        sDebugPlace = "First Checks"
-        DebugMsgBox(sDebugPlace, 3)
+        cad44instance.sDebugPlace = "First Checks"
+        cad44instance.DebugMsgBox(cad44instance.sDebugPlace, 3)
         Select Case psKind
             Case "Constraint"
                 If poDocumentType <> DocumentTypeEnum.kAssemblyDocumentObject Then
                     If pbUserCheck Then
-                        CAD44MessageBox(GetText("Only_Assemblies_Are_Handled", "Es werden nur Baugruppen behandelt.", "", "", ""), 0, 0, "center", "center", 0, 0, "center", 0, "", "", "", -1, "")
+                        cad44instance.CAD44MessageBox(cad44instance.GetText("Only_Assemblies_Are_Handled", "Es werden nur Baugruppen behandelt.", "", "", ""), 0, 0, "center", "center", 0, 0, "center", 0, "", "", "", -1, "")
                     End If
                     Return False
                 End If
             Case "Component"
                 If poDocumentType <> DocumentTypeEnum.kAssemblyDocumentObject Then
                     If pbUserCheck Then
-                        CAD44MessageBox(GetText("Only_Assemblies_Are_Handled", "Es werden nur Baugruppen behandelt.", "", "", ""), 0, 0, "center", "center", 0, 0, "center", 0, "", "", "", -1, "")
+                        cad44instance.CAD44MessageBox(cad44instance.GetText("Only_Assemblies_Are_Handled", "Es werden nur Baugruppen behandelt.", "", "", ""), 0, 0, "center", "center", 0, 0, "center", 0, "", "", "", -1, "")
                     End If
                     Return False
                 End If
             Case "ConstElem"
                 If poDocumentType <> DocumentTypeEnum.kAssemblyDocumentObject And poDocumentType <> DocumentTypeEnum.kPartDocumentObject Then
                     If pbUserCheck Then
-                        CAD44MessageBox(GetText("Only_Assemblies_Or_Parts_Are_Handled", "Es werden nur Bauteile und -gruppen behandelt.", "", "", ""), 0, 0, "center", "center", 0, 0, "center", 0, "", "", "", -1, "")
+                        cad44instance.CAD44MessageBox(cad44instance.GetText("Only_Assemblies_Or_Parts_Are_Handled", "Es werden nur Bauteile und -gruppen behandelt.", "", "", ""), 0, 0, "center", "center", 0, 0, "center", 0, "", "", "", -1, "")
                     End If
                     Return False
                 End If
@@ -413,7 +413,7 @@ Partial Public Class _
         ' Removing the workspace prefix makes the name project-relative. A file outside the
         ' workspace keeps its full path.
         sActualShortFileName = psActualFile.Replace(GetWorkSpacePath(), "")
-        psActualFile = GetNormalizedFileName(sActualShortFileName)
+        psActualFile = cad44instance.GetNormalizedFileName(sActualShortFileName)
         'ALTEREL file
         ReDim pasCompareData(-1)
         Select Case psKind
@@ -427,64 +427,64 @@ Partial Public Class _
                 MsgBox("Wrong kind of object")
                 Return False
         End Select
-        sDebugPlace = "FillArray"
-        DebugMsgBox(sDebugPlace, 3)
+        cad44instance.sDebugPlace = "FillArray"
+        cad44instance.DebugMsgBox(cad44instance.sDebugPlace, 3)
         sNormalizedFileName = psActualFile.ToLower
         ' Lookup cascade: each later step runs only while nothing has been found, so the first
         ' matching key wins. Reordering the steps changes which INI entry a file gets.
-        GetExpectedDataFromIni(psKind, sCategory & sNormalizedFileName, pasCompareData, sGeneralIniFile)
+        GetExpectedDataFromIni(psKind, sCategory & sNormalizedFileName, pasCompareData, cad44instance.sGeneralIniFile)
         'one additional possibilitie is that there is a combination with a FirstName
-        sDebugPlace = "Check combination with replace string for firstname"
-        DebugMsgBox(sDebugPlace, 3)
+        cad44instance.sDebugPlace = "Check combination with replace string for firstname"
+        cad44instance.DebugMsgBox(cad44instance.sDebugPlace, 3)
         If pasCompareData.GetUpperBound(0) = -1 Then
             sNormalizedFileName = psActualFile.ToLower
-            sNormalizedFileName = ReplaceFirstname(sNormalizedFileName, "_" & sReplaceStringFirstName)
-            GetExpectedDataFromIni(psKind, sCategory & sNormalizedFileName, pasCompareData, sGeneralIniFile)
+            sNormalizedFileName = cad44instance.ReplaceFirstname(sNormalizedFileName, "_" & cad44instance.sReplaceStringFirstName)
+            GetExpectedDataFromIni(psKind, sCategory & sNormalizedFileName, pasCompareData, cad44instance.sGeneralIniFile)
         End If
-        sDebugPlace = "Check combination with firstname"
-        DebugMsgBox(sDebugPlace, 3)
+        cad44instance.sDebugPlace = "Check combination with firstname"
+        cad44instance.DebugMsgBox(cad44instance.sDebugPlace, 3)
         If pasCompareData.GetUpperBound(0) = -1 Then
             sNormalizedFileName = psActualFile.ToLower
-            sNormalizedFileName = ReplaceFirstname(sNormalizedFileName, "")
-            GetExpectedDataFromIni(psKind, sCategory & sNormalizedFileName, pasCompareData, sGeneralIniFile)
+            sNormalizedFileName = cad44instance.ReplaceFirstname(sNormalizedFileName, "")
+            GetExpectedDataFromIni(psKind, sCategory & sNormalizedFileName, pasCompareData, cad44instance.sGeneralIniFile)
         End If
         'another possibilities that Security backups comes into play
-        sDebugPlace = "Check if file is security backup"
-        DebugMsgBox(sDebugPlace, 3)
+        cad44instance.sDebugPlace = "Check if file is security backup"
+        cad44instance.DebugMsgBox(cad44instance.sDebugPlace, 3)
         If pasCompareData.GetUpperBound(0) = -1 Then
             If isNotPreviousVersion(psActualFile) Then
-                sNormalizedFileName = DeDerivateFile(psActualFile, "_", "")
-                GetExpectedDataFromIni(psKind, sCategory & sNormalizedFileName, pasCompareData, sGeneralIniFile)
+                sNormalizedFileName = cad44instance.DeDerivateFile(psActualFile, "_", "")
+                GetExpectedDataFromIni(psKind, sCategory & sNormalizedFileName, pasCompareData, cad44instance.sGeneralIniFile)
             End If
         End If
 
 
-        sDebugPlace = "Check if double name in different projects"
-        DebugMsgBox(sDebugPlace, 3)
+        cad44instance.sDebugPlace = "Check if double name in different projects"
+        cad44instance.DebugMsgBox(cad44instance.sDebugPlace, 3)
         If pasCompareData.GetUpperBound(0) = -1 Then
-            sNormalizedFileName = GetProjectType(GetActualProject()) & ":" & psActualFile.ToLower
-            GetExpectedDataFromIni(psKind, sCategory & sNormalizedFileName, pasCompareData, sGeneralIniFile)
+            sNormalizedFileName = cad44instance.GetProjectType(GetActualProject()) & ":" & psActualFile.ToLower
+            GetExpectedDataFromIni(psKind, sCategory & sNormalizedFileName, pasCompareData, cad44instance.sGeneralIniFile)
         End If
         'another possibilities that Security backups comes into play
-        sDebugPlace = "Check if file is security backup and double name in different projects"
-        DebugMsgBox(sDebugPlace, 3)
+        cad44instance.sDebugPlace = "Check if file is security backup and double name in different projects"
+        cad44instance.DebugMsgBox(cad44instance.sDebugPlace, 3)
         If pasCompareData.GetUpperBound(0) = -1 Then
             If isNotPreviousVersion(psActualFile) Then
-                sNormalizedFileName = GetProjectType(GetActualProject()) & ":" & DeDerivateFile(psActualFile, "_", "")
-                GetExpectedDataFromIni(psKind, sCategory & sNormalizedFileName, pasCompareData, sGeneralIniFile)
+                sNormalizedFileName = cad44instance.GetProjectType(GetActualProject()) & ":" & cad44instance.DeDerivateFile(psActualFile, "_", "")
+                GetExpectedDataFromIni(psKind, sCategory & sNormalizedFileName, pasCompareData, cad44instance.sGeneralIniFile)
             End If
         End If
         'additional possibility if a tutor is using the addin
-        sDebugPlace = "Check if tutor Is using the addin"
-        DebugMsgBox(sDebugPlace, 3)
-        If pasCompareData.GetUpperBound(0) = -1 And bTutorMode Then
+        cad44instance.sDebugPlace = "Check if tutor Is using the addin"
+        cad44instance.DebugMsgBox(cad44instance.sDebugPlace, 3)
+        If pasCompareData.GetUpperBound(0) = -1 And cad44instance.bTutorMode Then
             sNormalizedFileName = psActualFile.ToLower
             ' Mid is 1-based, so this drops the first nine characters of the name.
             If sNormalizedFileName.StartsWith("partner") Then sNormalizedFileName = Mid(sNormalizedFileName, 10)
-            GetExpectedDataFromIni(psKind, sCategory & sNormalizedFileName, pasCompareData, sGeneralIniFile)
+            GetExpectedDataFromIni(psKind, sCategory & sNormalizedFileName, pasCompareData, cad44instance.sGeneralIniFile)
         End If
-        sDebugPlace = "Existence test"
-        DebugMsgBox(sDebugPlace, 3)
+        cad44instance.sDebugPlace = "Existence test"
+        cad44instance.DebugMsgBox(cad44instance.sDebugPlace, 3)
         If pasCompareData.GetUpperBound(0) = -1 Then
             'Datei nicht in der ALTEREL-Richtlinie zu finden
             If belongsToCAD44Universe(psActualFile, True) Then
@@ -496,38 +496,38 @@ Partial Public Class _
             Else
                 WriteItemCheck(pbUserCheck, sActualShortFileName, GetProjectName, psKind, "NotOK", "")
                 If pbUserCheck Then
-                    Dim sNoCAD44message As String = GetText("No_ALTEREL_File", "Die Datei mit dem Namen " & vbNewLine & sActualShortFileName & vbNewLine & "gehört nicht zum ALTEREL-Kurs." & vbNewLine, sActualShortFileName, "", "")
+                    Dim sNoCAD44message As String = cad44instance.GetText("No_ALTEREL_File", "Die Datei mit dem Namen " & vbNewLine & sActualShortFileName & vbNewLine & "gehört nicht zum ALTEREL-Kurs." & vbNewLine, sActualShortFileName, "", "")
                     Dim bPresumablyOK As Boolean = True
                     ' A drive letter such as "C:\..." puts ":" at position 2, which means the
                     ' workspace prefix was not removed, so the file lies outside the project path.
-                    If areEqual(Mid(psActualFile, 2, 1), ":") Then  'for many reasons other errors are possible if psActualFile is not passed without path
-                        sNoCAD44message &= vbNewLine & vbNewLine & GetText("File_Not_In_Project", "Die Datei " & psActualFile & " liegt nicht im Projektpfad", psActualFile, "", "")
+                    If cad44instance.areEqual(Mid(psActualFile, 2, 1), ":") Then  'for many reasons other errors are possible if psActualFile is not passed without path
+                        sNoCAD44message &= vbNewLine & vbNewLine & cad44instance.GetText("File_Not_In_Project", "Die Datei " & psActualFile & " liegt nicht im Projektpfad", psActualFile, "", "")
                         bPresumablyOK = False
                     End If
                     'Other explanation why is it not part of ALTEREL: it is simply in the wrong directory
                     If bPresumablyOK Then
-                        Dim sPathOverFilename As String = DeDerivateFile(Path.GetFileName(psActualFile).ToLower, "?", "")
-                        sPathOverFilename = GetNormalizedFileName(sPathOverFilename)
+                        Dim sPathOverFilename As String = cad44instance.DeDerivateFile(Path.GetFileName(psActualFile).ToLower, "?", "")
+                        sPathOverFilename = cad44instance.GetNormalizedFileName(sPathOverFilename)
                         ' The leading backslash makes EndsWith match a whole file name. For
                         ' example, "\plate.ipt" does not match "...\baseplate.ipt".
                         sPathOverFilename = "\" & sPathOverFilename
-                        For Each xCAD44File In asCAD44Files
+                        For Each xCAD44File In cad44instance.asCAD44Files
                             If xCAD44File.EndsWith(sPathOverFilename) Then
                                 Dim sCorrectPath As String = Path.GetDirectoryName(xCAD44File)
-                                sCorrectPath = ComponentToUpper(sCorrectPath, "_")
-                                sNoCAD44message &= vbNewLine & vbNewLine & GetText("File_In_Wrong_Directory", "Die Datei " & psActualFile & " soll im Verzeichnis " & sCorrectPath & " liegen.", psActualFile, sCorrectPath, "")
+                                sCorrectPath = cad44instance.ComponentToUpper(sCorrectPath, "_")
+                                sNoCAD44message &= vbNewLine & vbNewLine & cad44instance.GetText("File_In_Wrong_Directory", "Die Datei " & psActualFile & " soll im Verzeichnis " & sCorrectPath & " liegen.", psActualFile, sCorrectPath, "")
                                 bPresumablyOK = False
                                 Exit For
                             End If
                         Next
                         'check if file is an outside course file and should be moved to the root or begin of the project
                         If bPresumablyOK Then
-                            sPathOverFilename = DeDerivateFile(Path.GetFileName(psActualFile).ToLower, "_", "")
-                            sPathOverFilename = GetNormalizedFileName(sPathOverFilename)
+                            sPathOverFilename = cad44instance.DeDerivateFile(Path.GetFileName(psActualFile).ToLower, "_", "")
+                            sPathOverFilename = cad44instance.GetNormalizedFileName(sPathOverFilename)
                             ' Array.IndexOf needs an exact match, so only list entries with no
                             ' directory part qualify.
-                            If Array.IndexOf(asCAD44Files, sPathOverFilename) > -1 Then
-                                sNoCAD44message &= vbNewLine & vbNewLine & GetText("File_In_Belongs_To_Root", "Die Datei " & psActualFile & " soll auf der Ebene des Projektpfads liegen.", psActualFile, "", "")
+                            If Array.IndexOf(cad44instance.asCAD44Files, sPathOverFilename) > -1 Then
+                                sNoCAD44message &= vbNewLine & vbNewLine & cad44instance.GetText("File_In_Belongs_To_Root", "Die Datei " & psActualFile & " soll auf der Ebene des Projektpfads liegen.", psActualFile, "", "")
                                 bPresumablyOK = False
                             End If
                         End If
@@ -535,21 +535,21 @@ Partial Public Class _
                     'And finally look if it is a mistake, doing it last because it needs a lot of processing
                     If bPresumablyOK Then
                         Dim sNearestCADFile As String = NearestMatchCAD44File(psActualFile)
-                        If Not isEmpty(sNoCAD44message) Then
-                            sNoCAD44message &= vbNewLine & vbNewLine & GetText("Levenshtein_Message", vbNewLine & "Geringster Abweichung zu " & psActualFile & ": " & sNearestCADFile, psActualFile, sNearestCADFile, "")
+                        If Not cad44instance.isEmpty(sNoCAD44message) Then
+                            sNoCAD44message &= vbNewLine & vbNewLine & cad44instance.GetText("Levenshtein_Message", vbNewLine & "Geringster Abweichung zu " & psActualFile & ": " & sNearestCADFile, psActualFile, sNearestCADFile, "")
                         End If
                     End If
-                    CAD44MessageBox(sNoCAD44message, 0, 0, "center", "center", 0, 0, "center", 0, "", "", "", -1, "")
+                    cad44instance.CAD44MessageBox(sNoCAD44message, 0, 0, "center", "center", 0, 0, "center", 0, "", "", "", -1, "")
                 End If
                 Return False
             End If
         End If
         'If caddir and correct data found expand data
         sDesignParameterKey = GetDesignParameterINIKey(sCategory & sNormalizedFileName, GetValueDesignParameter, GetActualProject)
-        If areNotEqual(sCategory & sNormalizedFileName, sDesignParameterKey) Then
-            GetExpectedDataFromIni(psKind, sDesignParameterKey, pasCompareData, sGeneralIniFile)
+        If cad44instance.areNotEqual(sCategory & sNormalizedFileName, sDesignParameterKey) Then
+            GetExpectedDataFromIni(psKind, sDesignParameterKey, pasCompareData, cad44instance.sGeneralIniFile)
         End If
-        sDebugPlace = "End GetExpectedData"
+        cad44instance.sDebugPlace = "End GetExpectedData"
         Return True
     End Function
     ''' <summary>
@@ -569,7 +569,7 @@ Partial Public Class _
         Dim iTermDistance As Integer = LevenshteinDistance(psString1, psString2)
         If iTermDistance = 0 Then
             piTempScore -= piEqualSubstractor
-        ElseIf iTermDistance < iLevenshteinThreshold Then
+        ElseIf iTermDistance < cad44instance.iLevenshteinThreshold Then
             piTempScore = piTempScore - piUnequalSubstractor + iTermDistance
         End If
         Return piTempScore
@@ -584,14 +584,14 @@ Partial Public Class _
     ) As Boolean
 
         ' Nothing to check when both checks are off.
-        If pbCheckComponentChecked = False And bCheckComponentReferences = False Then Return True
+        If pbCheckComponentChecked = False And cad44instance.bCheckComponentReferences = False Then Return True
 
         If poDocument.DocumentType <> DocumentTypeEnum.kAssemblyDocumentObject _
             And poDocument.DocumentType <> DocumentTypeEnum.kPartDocumentObject Then Return True
 
-        If Not areEqual(psKind, "Component") And Not areEqual(psKind, "ConstElem") Then Return True
+        If Not cad44instance.areEqual(psKind, "Component") And Not cad44instance.areEqual(psKind, "ConstElem") Then Return True
         ' Construction-element checks look at referenced files of parts only.
-        If areEqual(psKind, "ConstElem") And poDocument.DocumentType = DocumentTypeEnum.kAssemblyDocumentObject Then Return True
+        If cad44instance.areEqual(psKind, "ConstElem") And poDocument.DocumentType = DocumentTypeEnum.kAssemblyDocumentObject Then Return True
         Dim sWorkSpacePath As String = GetWorkSpacePath
         Dim sActualShortFileName As String = poDocument.FullFileName.Replace(sWorkSpacePath, "") 'Project homeless
         Dim sNoProjectPathedComponents As String = ""   'Project homeless
@@ -612,30 +612,30 @@ Partial Public Class _
                     End If
                 End If
             Else
-                If bCheckComponentReferences Then
+                If cad44instance.bCheckComponentReferences Then
                     sNoProjectPathedComponents &= sComponentPath & vbNewLine    'Project homeless
                 End If
             End If
         Next
 
-        If Not isEmpty(sNoProjectPathedComponents) Then 'Project homeless
-            sMessage = GetText("Files_Which_Dont_Belong_To_Project", "Folgende Dateien sind nicht im Projektpfad zu finden: " & vbNewLine & vbNewLine & sNoProjectPathedComponents, sNoProjectPathedComponents, "", "")
+        If Not cad44instance.isEmpty(sNoProjectPathedComponents) Then 'Project homeless
+            sMessage = cad44instance.GetText("Files_Which_Dont_Belong_To_Project", "Folgende Dateien sind nicht im Projektpfad zu finden: " & vbNewLine & vbNewLine & sNoProjectPathedComponents, sNoProjectPathedComponents, "", "")
             ' Records an error code such as "Component3;". Codes are kept even when no message is
             ' shown.
             sGeometryErrors &= psKind & "3" & ";"
             ' Once False, bPresumablyOK stays False, because each later result is combined with
             ' And.
-            bPresumablyOK = bPresumablyOK And ignoreCheck(bForceComponentReferences, sActualShortFileName, "012")
+            bPresumablyOK = bPresumablyOK And ignoreCheck(cad44instance.bForceComponentReferences, sActualShortFileName, "012")
         End If
-        If Not isEmpty(sNoCheckedComponents) Then
-            If isNotEmpty(sMessage) Then sMessage &= vbNewLine & vbNewLine
-            sMessage &= GetText("Assemblies_With_Missing_Checks", "Folgende Baugruppen haben nicht alle Überprüfungen: " & vbNewLine & vbNewLine & sNoCheckedComponents, sNoCheckedComponents, "", "")
+        If Not cad44instance.isEmpty(sNoCheckedComponents) Then
+            If cad44instance.isNotEmpty(sMessage) Then sMessage &= vbNewLine & vbNewLine
+            sMessage &= cad44instance.GetText("Assemblies_With_Missing_Checks", "Folgende Baugruppen haben nicht alle Überprüfungen: " & vbNewLine & vbNewLine & sNoCheckedComponents, sNoCheckedComponents, "", "")
             sGeometryErrors &= psKind & "4" & ";"
             ' Forcing the completed-check rule applies only to user-started checks.
             bPresumablyOK = bPresumablyOK And ignoreCheck(pbForceComponentChecked And pbUserCheck, sActualShortFileName, "013")
         End If
-        If Not isEmpty(sMessage) And pbUserCheck Then
-            CAD44MessageBox(sMessage, 0, 0, "center", "center", 0, 0, "center", 0, "", "", "", -1, "")
+        If Not cad44instance.isEmpty(sMessage) And pbUserCheck Then
+            cad44instance.CAD44MessageBox(sMessage, 0, 0, "center", "center", 0, 0, "center", 0, "", "", "", -1, "")
         End If
         Return bPresumablyOK
     End Function
