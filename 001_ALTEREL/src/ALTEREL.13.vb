@@ -50,6 +50,7 @@ Partial Public Class ALTEREL
         If bBralaNoIsInactive Then Exit Sub
         ReadChecks(sGeneralIniFile)
         ReadWorkPlace(sGeneralIniFile)
+        sCAD44ErrorLogfile = sCompleteHomePathService & sCAD44Program & csLOGExtension   'Protokoll im Service-Ordner des Teilnehmers
 
         ' 5. Listen aus der allgemeinen INI (ReadUserIniFile braucht asProjects, asProjectNames und asCertificates)
         FillMultiDimArray("Projekte", asProjects, 11)
