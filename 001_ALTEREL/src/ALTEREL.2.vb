@@ -317,9 +317,9 @@ Partial Public Class ALTEREL
         End If
         sIDs = psCourseID.Split(":")
         If bUseClassInternal Then
-            Return isNotEmpty(sClass) And isNotEmpty(sGroup) And isNotEmpty(sGroup) And isNotEmpty(sKurs)
+            Return sIDs.GetUpperBound(0) = 3 AndAlso isNotEmpty(sIDs(0)) AndAlso isNotEmpty(sIDs(1)) AndAlso isNotEmpty(sIDs(2)) AndAlso isNotEmpty(sIDs(3))
         Else
-            Return isNotEmpty(sGroup) And isNotEmpty(sGroup) And isNotEmpty(sKurs)
+            Return sIDs.GetUpperBound(0) = 2 AndAlso isNotEmpty(sIDs(0)) AndAlso isNotEmpty(sIDs(1)) AndAlso isNotEmpty(sIDs(2))
         End If
     End Function
     Public Function CourseGroupID(Optional psClass As String = "", Optional psGroup As String = "", Optional psKurs As String = "", Optional psUseClass As String = "") As String

@@ -121,7 +121,7 @@ Partial Public Class ALTEREL
         End If
         ' Unlike the user INI file, the group INI file name is always rebuilt.
         Me.sGroupIniFileName = Replace(csLocalIniFileName, ".", Me.sPostFixGroup & ".",,, CompareMethod.Text)
-        Me.sPartnerIniFileName = "Partner" & Me.sPartner & csINIExtension
+        Me.sPartnerIniFileName = "Partner" & Me.sReplaceStringPartner & csINIExtension
         ' The group path is built from the root and sCourseEnvironment. The group service path,
         ' the group and partner INI files and the transfer path below all depend on it.
         Me.sCompleteGroupPath = Me.GetGroupDirectory(sGroupPathRoot, sCourseEnvironment)

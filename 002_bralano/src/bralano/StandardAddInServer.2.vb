@@ -19,7 +19,7 @@ Partial Public Class StandardAddInServer
                 ' wherever the workspace root lies. An unsaved document has an empty FullFileName,
                 ' which is why the emptiness test comes after this line.
                 sFilter = sFilter.Replace(GetWorkSpacePath(), "")
-                Dim sConstElemSection As String = "ConstElem:" & sFilter
+                Dim sConstElemSection As String = ALTEREL.ALTEREL.csCAD44ConstElemIniSection & cad44instance.GetNormalizedFileName(sFilter)
                 If cad44instance.isEmpty(sFilter) Then
                     cad44instance.CAD44MessageBox(cad44instance.GetText("Please_Save_First_Then_Check", "Vor der Überprüfung bitte die Datei speichern", "", "", ""), 0, 0, "center", "center", 0, 0, "center", 0, "", "", "", -1, "")
                     Exit Sub
@@ -121,7 +121,7 @@ Partial Public Class StandardAddInServer
                 ' FeatCount stores the raw number of features, including those with an empty
                 ' identifier. The Feat keys count only the non-empty ones, so the two can differ.
                 If iFeatCount > 0 Then
-                    cad44instance.INI_WriteValue(sConstElemSection, "FeatCount", iFeatCount, cad44instance.sGeneralIniFile)
+                    cad44instance.INI_WriteValue("Konstruktionselemente", My.Computer.FileSystem.GetFileInfo(m_inventorApplication.ActiveDocument.FullFileName).Name, iFeatCount, cad44instance.sGeneralIniFile)
                 End If
                 For iFeat As Integer = 1 To iFeatCount
                     Dim oFeat As Inventor.PartFeature
@@ -189,7 +189,7 @@ Partial Public Class StandardAddInServer
                 Exit Sub
             End If
             sFilter = sFilter.Replace(GetWorkSpacePath(), "")
-            Dim sConstrSection As String = "Constraints:" & sFilter
+            Dim sConstrSection As String = ALTEREL.ALTEREL.csCAD44ConstraintIniSection & cad44instance.GetNormalizedFileName(sFilter)
             ' The section is cleared so that deleted constraints do not remain listed. Constraint
             ' keys are numbered only over constraints with a non-empty identifier.
             cad44instance.INI_EmptySection(sConstrSection, cad44instance.sGeneralIniFile)

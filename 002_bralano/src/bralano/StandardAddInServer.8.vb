@@ -476,7 +476,7 @@ Namespace bralano
 						dim sTestPart as string = pasTestData(iTest) & "$"
 						dim asTestParts() as string = (sTestPart).Split("$")
 
-						If asTestParts(0).IndexOf("SomeTimesFlexible") <> 0 then
+						If asTestParts(0).IndexOf("SomeTimesFlexible") > -1 then
 							ReDim Preserve asTestParts(1)
 							'Add component with overwritten relative reference
 							dim asPart() as string

@@ -113,6 +113,102 @@ Namespace bralano
         End Sub
 
         ''' <summary>
+        ''' Called by Inventor when it loads the AddIn. Keeps the application and the client id,
+        ''' defines the buttons, joins the commands and the document events and, the first time,
+        ''' builds the ribbon (or the classic panel bar). While ALTEREL is inactive only Help is
+        ''' joined: it is the one handler that reports that state, the others expect an active
+        ''' library.
+        ''' </summary>
+        Public Sub Activate(AddInSiteObject As ApplicationAddInSite, FirstTime As Boolean) Implements Inventor.ApplicationAddInServer.Activate
+            m_inventorApplication = AddInSiteObject.Application
+            m_ClientID = "{" & CType(Attribute.GetCustomAttribute(GetType(StandardAddInServer), GetType(GuidAttribute)), GuidAttribute).Value & "}"
+            Dim bActive As Boolean = Not cad44instance.bBralaNoIsInactive
+
+            m_CAD44buttonCheckAll = NewCAD44Button(cad44instance.csUIRibbonInternalNameCheckAll, "Button_Check_All", "Alles prüfen", "Prüft Komponenten, Konstruktionselemente und Beziehungen", CommandTypesEnum.kQueryOnlyCmdType, Nothing, AddressOf CheckAll_OnExecute, bActive)
+            m_CAD44buttonCheckComponents = NewCAD44Button(cad44instance.csUIRibbonInternalNameCheckComponents, "Button_Check_Components", "Komponenten prüfen", "Prüft die Komponenten der Baugruppe", CommandTypesEnum.kQueryOnlyCmdType, smallPictureCComponent, AddressOf CheckComponents_OnExecute, bActive)
+            m_CAD44buttonCheckConstElems = NewCAD44Button(cad44instance.csUIRibbonInternalNameCheckConstElems, "Button_Check_ConstElems", "Konstruktionselemente prüfen", "Prüft die Konstruktionselemente", CommandTypesEnum.kQueryOnlyCmdType, smallPictureCConstElem, AddressOf CheckConstElems_OnExecute, bActive)
+            m_CAD44buttonCheckConstraints = NewCAD44Button(cad44instance.csUIRibbonInternalNameCheckConstraints, "Button_Check_Constraints", "Beziehungen prüfen", "Prüft die Beziehungen der Baugruppe", CommandTypesEnum.kQueryOnlyCmdType, smallPictureCC, AddressOf CheckConstraints_OnExecute, bActive)
+            m_CAD44buttonCheckFolders = NewCAD44Button(cad44instance.csUIRibbonInternalNameCheckFolders, "Button_Check_Folders", "Ordner prüfen", "Prüft, ob alle Dateien zum Projekt gehören", CommandTypesEnum.kQueryOnlyCmdType, Nothing, AddressOf CheckFolders_OnExecute, bActive)
+            m_CAD44buttonListConstraints = NewCAD44Button(cad44instance.csUIRibbonInternalNameListConstraints, "Button_List_Constraints", "Beziehungen auflisten", "Liste bestehender Beziehungen", CommandTypesEnum.kQueryOnlyCmdType, smallPictureLC, AddressOf ListConstraints_OnExecute, bActive)
+            m_CAD44buttonRequiredConstraints = NewCAD44Button(cad44instance.csUIRibbonInternalNameRequiredConstraints, "Button_Required_Constraints", "Erwartete Beziehungen", "Liste erwarteter Beziehungen", CommandTypesEnum.kQueryOnlyCmdType, smallPictureRC, AddressOf RequiredConstraints_OnExecute, bActive)
+            m_CAD44buttonWriteComponents = NewCAD44Button(cad44instance.csUIRibbonInternalNameWriteComponents, "Button_Write_Components", "Komponenten schreiben", "Schreibt die Komponenten als Vorgabe (Admin-Mode)", CommandTypesEnum.kNonShapeEditCmdType, Nothing, AddressOf WriteComponents, bActive)
+            m_CAD44buttonWriteConstElems = NewCAD44Button(cad44instance.csUIRibbonInternalNameWriteConstElems, "Button_Write_ConstElems", "Konstruktionselemente schreiben", "Schreibt die Konstruktionselemente als Vorgabe (Admin-Mode)", CommandTypesEnum.kNonShapeEditCmdType, Nothing, AddressOf WriteConstElems, bActive)
+            m_CAD44buttonWriteConstraints = NewCAD44Button(cad44instance.csUIRibbonInternalNameWriteConstraints, "Button_Write_Constraints", "Beziehungen schreiben", "Schreibt die Beziehungen als Vorgabe (Admin-Mode)", CommandTypesEnum.kNonShapeEditCmdType, Nothing, AddressOf WriteConstraints, bActive)
+            m_CAD44buttonBoundingBox = NewCAD44Button(cad44instance.csUIRibbonInternalNameBoundingBox, "Button_Bounding_Box", "Begrenzungsrahmen", "Zeichnet den engsten Begrenzungsrahmen", CommandTypesEnum.kShapeEditCmdType, Nothing, AddressOf ShowBoundingBox, bActive)
+            m_CAD44buttonConvertFiles = NewCAD44Button(cad44instance.csUIRibbonInternalNameConvertFiles, "Button_Convert_Files", "Dateien konvertieren", "Konvertiert die Dateien (Admin-Mode)", CommandTypesEnum.kFileOperationsCmdType, Nothing, AddressOf ConvertFiles, bActive)
+            m_CAD44buttonHelp = NewCAD44Button(cad44instance.csUIRibbonInternalNameHelp, "Button_Help", "Hilfe", "Hilfe zum Addin", CommandTypesEnum.kQueryOnlyCmdType, Nothing, AddressOf CAD44Help, True)
+
+            m_AppEvents = m_inventorApplication.ApplicationEvents
+            If bActive Then
+                AddHandler m_AppEvents.OnSaveDocument, AddressOf m_ApplicationEvents_OnSaveDocument
+                AddHandler m_AppEvents.OnNewDocument, AddressOf m_ApplicationEvents_OnNewDocument
+                AddHandler m_AppEvents.OnOpenDocument, AddressOf m_ApplicationEvents_OnOpenDocument
+                AddHandler m_AppEvents.OnInitializeDocument, AddressOf m_ApplicationEvents_OnInitializeDocument
+            End If
+
+            If FirstTime Then
+                If m_inventorApplication.UserInterfaceManager.InterfaceStyle = InterfaceStyleEnum.kRibbonInterface Then
+                    CreateOrUpdateRibbonUserInterface()
+                Else
+                    CreateClassicInterface()
+                End If
+            End If
+        End Sub
+
+        ''' <summary>
+        ''' Called by Inventor when it unloads the AddIn: lets go of the commands, the document
+        ''' events and the objects Activate kept.
+        ''' </summary>
+        Public Sub Deactivate() Implements Inventor.ApplicationAddInServer.Deactivate
+            For Each oDetach As Action In aoButtonDetaches
+                oDetach()
+            Next
+            aoButtonDetaches.Clear()
+            If m_AppEvents IsNot Nothing Then
+                RemoveHandler m_AppEvents.OnSaveDocument, AddressOf m_ApplicationEvents_OnSaveDocument
+                RemoveHandler m_AppEvents.OnNewDocument, AddressOf m_ApplicationEvents_OnNewDocument
+                RemoveHandler m_AppEvents.OnOpenDocument, AddressOf m_ApplicationEvents_OnOpenDocument
+                RemoveHandler m_AppEvents.OnInitializeDocument, AddressOf m_ApplicationEvents_OnInitializeDocument
+            End If
+            m_AppEvents = Nothing
+            m_CAD44buttonCheckAll = Nothing
+            m_CAD44buttonCheckComponents = Nothing
+            m_CAD44buttonCheckConstElems = Nothing
+            m_CAD44buttonCheckConstraints = Nothing
+            m_CAD44buttonCheckFolders = Nothing
+            m_CAD44buttonListConstraints = Nothing
+            m_CAD44buttonRequiredConstraints = Nothing
+            m_CAD44buttonWriteComponents = Nothing
+            m_CAD44buttonWriteConstElems = Nothing
+            m_CAD44buttonWriteConstraints = Nothing
+            m_CAD44buttonBoundingBox = Nothing
+            m_CAD44buttonConvertFiles = Nothing
+            m_CAD44buttonHelp = Nothing
+            m_inventorApplication = Nothing
+            GC.Collect()
+            GC.WaitForPendingFinalizers()
+        End Sub
+
+        ''' <summary>Undoes each OnExecute join of NewCAD44Button; Deactivate runs them.</summary>
+        Private aoButtonDetaches As New List(Of Action)
+
+        ''' <summary>
+        ''' Defines a button with the client id; the display name and description come from the
+        ''' texts (psTextKey, psTextKey & "_Description"). The handler takes no Context, so it is
+        ''' joined through a delegate that is kept to take it off again.
+        ''' </summary>
+        Private Function NewCAD44Button(psInternalName As String, psTextKey As String, psDisplayName As String, psDescription As String, peType As CommandTypesEnum, poPicture As IPictureDisp, poHandler As Action, pbJoin As Boolean) As ButtonDefinition
+            Dim sDescription As String = cad44instance.GetText(psTextKey & "_Description", psDescription)
+            Dim oButton As ButtonDefinition = m_inventorApplication.CommandManager.ControlDefinitions.AddButtonDefinition(cad44instance.GetText(psTextKey, psDisplayName), psInternalName, peType, m_ClientID, sDescription, sDescription, poPicture, poPicture)
+            If pbJoin Then
+                Dim dOnExecute = Sub(Context As NameValueMap) poHandler()
+                AddHandler oButton.OnExecute, dOnExecute
+                aoButtonDetaches.Add(Sub() RemoveHandler oButton.OnExecute, dOnExecute)
+            End If
+            Return oButton
+        End Function
+
+        ''' <summary>
         ''' Reset first so that a cancel from an earlier run does not stop this one. Each later
         ''' check runs only if the check before it left bContinue set, and bCheckAllRunning is
         ''' cleared on every path that ends the run.
@@ -296,7 +392,7 @@ Namespace bralano
 
                 ' The workspace path is removed so the section key is relative to the workspace.
                 sActualFullFileName = sActualFullFileName.Replace(GetWorkSpacePath, "")
-                sHeader = "Components:" & sActualFullFileName
+                sHeader = ALTEREL.ALTEREL.csCAD44ComponentIniSection & cad44instance.GetNormalizedFileName(sActualFullFileName)
                 ' The section is emptied before writing so entries left from an earlier, larger
                 ' component list do not remain.
                 cad44instance.INI_EmptySection(sHeader, cad44instance.sGeneralIniFile)

@@ -1,0 +1,60 @@
+Public Class ReportingTests
+
+    ''' <summary>
+    ''' Gruppen- und Partner-INI unter der Kurs-ID und die Berichtsdatei (ReportTransferMode=0:
+    ''' Report-A071-Hubwagen44.ini in AdminDataPath, keine Übertragung): Einträge werden
+    ''' unterschrieben; ein Eintrag an der Unterschrift vorbei macht die Datei ungültig, und das
+    ''' nächste Löschen baut den Abschnitt aus den Teilnehmerdaten neu auf.
+    ''' </summary>
+    <Fact>
+    Public Sub GroupPartnerAndReportingFilesAreWrittenAndSigned()
+        Using oSettings As New ShippedSettings
+            Dim oAlterel As Global.ALTEREL.ALTEREL = oSettings.Start()
+            Dim sCourseID As String = oAlterel.CourseID()
+
+            ' Gruppen-INI: Abschnitt ist die Kurs-ID
+            Assert.True(oAlterel.GROUPINI_WriteValue("Stand", "3"))
+            Assert.Equal("3", oAlterel.INI_ReadValue(sCourseID, "Stand", "", Path.Combine(oSettings.sRoot, "gruppe", "Service44", "Testat.ini")))
+            Assert.Equal("3", oAlterel.GROUPINI_ReadValue("Stand", ""))
+            Assert.Equal({"Stand=3" & vbNullChar, Nothing}, oAlterel.GROUPINI_ReadSection())
+            Assert.True(oAlterel.GROUPINI_DeleteValue("Stand"))
+            Assert.Equal("weg", oAlterel.GROUPINI_ReadValue("Stand", "weg"))
+            oAlterel.GROUPINI_WriteValue("Stand", "4")
+            oAlterel.GROUPINI_DeleteSection()
+            Assert.Equal("weg", oAlterel.GROUPINI_ReadValue("Stand", "weg"))
+            Assert.True(oAlterel.PARTNERINI_WriteValue("Projekt", "Hubwagen45"))
+            Assert.Equal("Hubwagen45", oAlterel.INI_ReadValue("Partner", "Projekt", "", Path.Combine(oSettings.sRoot, "gruppe", "Service44", "Partner1.ini")))
+
+            ' Berichtsdatei
+            Dim sReport As String = oAlterel.sReportingFile
+            Assert.Equal(oSettings.sRoot & "\home\Service44\Report-A071-Hubwagen44.ini", sReport)
+            Assert.True(oAlterel.REPORTING_WriteValue("Hubwagen.I", "OK", True))
+            Assert.True(oAlterel.REPORTING_WriteValue("Notiz", "ohne Unterschrift", True, "Betreuer"))
+            Assert.Equal("OK", oAlterel.REPORTING_ReadValue("Hubwagen.I", ""))
+            Assert.Equal({"Hubwagen.I"}, oAlterel.REPORTING_ReadSectionKeys())
+            Assert.Equal({"Notiz=ohne Unterschrift" & vbNullChar, Nothing}, oAlterel.REPORTING_ReadSection("Betreuer"))
+            Assert.True(oAlterel.isReportingFile(sReport, sCourseID))
+            Assert.True(oAlterel.isValidReportingFile(sReport, sCourseID))
+
+            ' Ein Testat an der Unterschrift vorbei: ungültig, das Löschen baut den Abschnitt neu auf
+            oAlterel.INI_WriteValue(sCourseID, "Hubwagen.II", "OK", sReport)
+            Assert.False(oAlterel.isValidReportingFile(sReport, sCourseID))
+            Assert.True(oAlterel.REPORTING_DeleteValue("Hubwagen.I"))
+            Assert.Equal({"Kennung", "Vorname", "Level", "DatenProtokollieren", "DatenTeilen"}, oAlterel.REPORTING_ReadSectionKeys())
+            Assert.Equal("amuster", oAlterel.REPORTING_ReadValue("Kennung", ""))
+            Assert.True(oAlterel.isValidReportingFile(sReport, sCourseID))
+
+            ' Unterschreiben (Übertragung ist aus) und Abschnitte löschen
+            oAlterel.REPORTING_WriteValue("Hubwagen.I", "OK")
+            Assert.False(oAlterel.isValidReportingFile(sReport, sCourseID))
+            oAlterel.SignReportingFileWithTransfer("Hubwagen.I")
+            Assert.True(oAlterel.isValidReportingFile(sReport, sCourseID))
+            Assert.True(oAlterel.REPORTING_DeleteSection(True, "Betreuer"))
+            Assert.Equal("weg", oAlterel.REPORTING_ReadValue("Notiz", "weg", "Betreuer"))
+            Assert.True(oAlterel.REPORTING_DeleteSection())
+            Assert.Empty(oAlterel.REPORTING_ReadSectionKeys())
+            Assert.True(oAlterel.isValidReportingFile(sReport, sCourseID))
+        End Using
+    End Sub
+
+End Class
