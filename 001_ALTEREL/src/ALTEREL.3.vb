@@ -60,7 +60,7 @@ Partial Public Class ALTEREL
         bAdminModeLoad = INI_ReadBoolValue("Teilnehmer", "AdminModeDateiLaden", "N", sUserIniFile)
         sClass = INI_ReadValue("Teilnehmer", "Klasse", "", sUserIniFile)
         iLevel = CInt(INI_ReadValue("Teilnehmer", "Level", CStr(iDefaultLevel), sUserIniFile))
-        bMatchedDataShown = INI_ReadBoolValue("Allgemein", "MatchedDataShown", CStr(bMatchedDataShown), sUserIniFile)
+        bMatchedDataShown = INI_ReadBoolValue("Allgemein", "MatchedDataShown", If(bMatchedDataShown, csYes, "N"), sUserIniFile)
         bTutorMode = INI_ReadBoolValue("Erteilte", "IsTutor", "N", sUserIniFile)
 
         ' The level is kept at 1 or higher, and the corrected value is written back so the file
@@ -248,6 +248,7 @@ Partial Public Class ALTEREL
 
     Sub GetDesignParameterValues(ByVal psProject As String)
         Dim iIndex As Integer = Array.IndexOf(asProjectNames, psProject.ToLower)
+        iActiveProjectIndex = iIndex            'Zeile des aktiven Projekts in asProjects (-1: unbekannt)
         If iIndex < 0 Then
             sDesignParameter = ""
             sDesignParameterStartupValue = ""
@@ -394,6 +395,7 @@ Partial Public Class ALTEREL
         Dim oDoc As ApprenticeServerDocument
         Try
             ' This opens its own document object and does not use the cached oApprDoc.
+            If myInventorInterfaceApp Is Nothing Then myInventorInterfaceApp = New Inventor.ApprenticeServerComponent()
             oDoc = myInventorInterfaceApp.Open(psFile)
         Catch ex As Exception
             Return False

@@ -537,8 +537,8 @@ Partial Public Class ALTEREL
         Dim lsServer As String = ""
 
         If psFile.IndexOf("\") > -1 Then
-            lsFile = Mid(psFile, psFile.IndexOf("\") + 1)
-            lsServer = Strings.Left(psFile, psFile.IndexOf("\"))
+            lsFile = Mid(psFile, psFile.LastIndexOf("\") + 1)
+            lsServer = Strings.Left(psFile, psFile.LastIndexOf("\"))
         End If
 
         ' With "?" requested, the candidates are tried in the order "?", "!", "+", "_", and the

@@ -28,8 +28,8 @@ Partial Public Class ALTEREL
         Dim sName As String = psFile
         Dim sPath As String = ""
         If psFile.IndexOf("\") > -1 Then
-            sName = Mid(psFile, psFile.IndexOf("\") + 1)
-            sPath = Left(psFile, psFile.IndexOf("\"))
+            sName = Mid(psFile, psFile.LastIndexOf("\") + 1)
+            sPath = Left(psFile, psFile.LastIndexOf("\"))
         End If
 
         ' With "?" the first of ?, !, + and _ found in the name is used, in that order. Only one
@@ -614,8 +614,8 @@ Partial Public Class ALTEREL
     'Translate double from system to literals
     ' ########################################################################################################
     Public Function CAD44Number(psNumber As String)
-        ' When True, numbers pass unchanged; otherwise the system separator is replaced by ",".
-        If bDecimalTranslationNeeded Then
+        ' When False, numbers pass unchanged; otherwise the system separator is replaced by ",".
+        If Not bDecimalTranslationNeeded Then
             Return psNumber
         End If
 
@@ -833,8 +833,8 @@ Partial Public Class ALTEREL
         If bValuesIdentical Then
             bReturnValue = True
         ElseIf psTestString1.IndexOf("$") > -1 Then
-            bReturnValue = doPointsMatch(Left(psTestString1, psTestString1.IndexOf(":")), psTestString2) Or _
-                            doPointsMatch(Mid(psTestString1, psTestString1.IndexOf(":") + 2), psTestString2)
+            bReturnValue = doPointsMatch(Left(psTestString1, psTestString1.IndexOf("$")), psTestString2) Or _
+                            doPointsMatch(Mid(psTestString1, psTestString1.IndexOf("$") + 2), psTestString2)
         Else
             'Delete ( and )
             Try

@@ -414,8 +414,8 @@ Partial Public Class ALTEREL
  Public Function isINIFingerPrintUpToDate(ByVal psINIFile As String) As Boolean
    Dim iFingerint1, iFingerPrint2 As Integer
    ' CalcINIFingerPrint stores its result in the file as a side effect.
-   iFingerint1 = CalcINIFingerPrint(psINIFile)
    iFingerPrint2 = CInt(INI_ReadValue("Intern", "FingerPrint", "0", psINIFile))
+   iFingerint1 = CalcINIFingerPrint(psINIFile)
    Return iFingerint1 = iFingerPrint2
  End Function
 
@@ -578,7 +578,7 @@ Partial Public Class ALTEREL
    If bUseClass Then
      iLengthDiff = 0
    Else
-     bUseClass = True
+     bUseClass = False
    End If
 
                                                                                    'Belegen der Tabellenelemente mit false

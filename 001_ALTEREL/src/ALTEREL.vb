@@ -1275,7 +1275,7 @@ Partial Public Class ALTEREL
     Public sCAD44DataCollector As String
     Public sCAD44ErrorLogfile As String
     Public sReportingFile As String
-    Public sViewedFileTypes As String
+    Public sViewedFileTypes As String = ""
     Public sTutoringEMailAdr As String
     Public sProjectsWithOtherPartnersList As String
     Public sUserProjectsWithOtherPartnersList As String

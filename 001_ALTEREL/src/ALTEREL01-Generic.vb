@@ -482,7 +482,7 @@ Partial Public Class ALTEREL
             End If
             Dim i As Integer
             i = Array.IndexOf(pasCertificates, sCertificate)
-            If abCertificateLevels(Array.IndexOf(pasCertificates, sCertificate), iParticipantLevel) Then
+            If abCertificateLevels(Array.IndexOf(pasCertificates, sCertificate), iParticipantLevel - 1) Then
                 If areEqual(sCertificateStatus, csOK) Then
                     sResult = sResult & "■"
                     iCertificateEarned = iCertificateEarned + 1

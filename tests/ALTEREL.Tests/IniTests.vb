@@ -6,11 +6,9 @@ Public Class IniTests
     ''' </summary>
     <Fact>
     Public Sub IniFileIsWrittenReadAndPruned()
-        Dim sDir As String = Path.Combine(Path.GetTempPath(), "IniTests-" & Guid.NewGuid().ToString("N"))
-        Directory.CreateDirectory(sDir)
-        Try
-            Dim oAlterel As Global.ALTEREL.ALTEREL = NewAlterel()
-            Dim sFile As String = Path.Combine(sDir, "Testat.ini")
+        Using oSettings As New ShippedSettings
+            Dim oAlterel As Global.ALTEREL.ALTEREL = oSettings.Start()
+            Dim sFile As String = Path.Combine(oSettings.sRoot, "Neu.ini")
 
             ' Der erste Schreibzugriff legt die Datei an; Abschnitte und Schlüssel ohne Groß-/Kleinschreibung
             Assert.True(oAlterel.INI_WriteValue("Kurs", "Aktiv", "Y", sFile))
@@ -35,17 +33,7 @@ Public Class IniTests
 
             Assert.True(oAlterel.INI_DeleteSection("Kurs", sFile))
             Assert.Equal(New String() {"Intern", ""}, oAlterel.INI_ReadSections(sFile))
-        Finally
-            Directory.Delete(sDir, True)
-        End Try
+        End Using
     End Sub
-
-    ''' <summary>
-    ''' Eine Instanz ohne den Start (New(pasArgs, psCaller) sucht und liest die allgemeine INI,
-    ''' Netzlaufwerke und die Teilnehmer-INI); die INI-Zugriffe brauchen keinen Zustand der Instanz.
-    ''' </summary>
-    Private Function NewAlterel() As Global.ALTEREL.ALTEREL
-        Return CType(Runtime.Serialization.FormatterServices.GetUninitializedObject(GetType(Global.ALTEREL.ALTEREL)), Global.ALTEREL.ALTEREL)
-    End Function
 
 End Class

@@ -36,18 +36,20 @@ Public Class ReportingTests
             Assert.True(oAlterel.isReportingFile(sReport, sCourseID))
             Assert.True(oAlterel.isValidReportingFile(sReport, sCourseID))
 
-            ' Ein Testat an der Unterschrift vorbei: ungültig, das Löschen baut den Abschnitt neu auf
+            ' Ein Testat an der Unterschrift vorbei: ungültig, das Löschen baut den Abschnitt aus den
+            ' Teilnehmerdaten und [Erteilte] der Teilnehmer-INI (gültige Magic Number) neu auf
+            oAlterel.INI_WriteValue_Protected("Erteilte", "Hubwagen.I", "OK")
             oAlterel.INI_WriteValue(sCourseID, "Hubwagen.II", "OK", sReport)
             Assert.False(oAlterel.isValidReportingFile(sReport, sCourseID))
-            Assert.True(oAlterel.REPORTING_DeleteValue("Hubwagen.I"))
-            Assert.Equal({"Kennung", "Vorname", "Level", "DatenProtokollieren", "DatenTeilen"}, oAlterel.REPORTING_ReadSectionKeys())
-            Assert.Equal("amuster", oAlterel.REPORTING_ReadValue("Kennung", ""))
+            Assert.True(oAlterel.REPORTING_DeleteValue("Notiz"))
+            Assert.Equal({"Kennung", "Vorname", "Level", "DatenProtokollieren", "DatenTeilen", "IsTutor", "Hubwagen.I"}, oAlterel.REPORTING_ReadSectionKeys())
+            Assert.Equal({"amuster", "OK"}, {oAlterel.REPORTING_ReadValue("Kennung", ""), oAlterel.REPORTING_ReadValue("Hubwagen.I", "")})
             Assert.True(oAlterel.isValidReportingFile(sReport, sCourseID))
 
             ' Unterschreiben (Übertragung ist aus) und Abschnitte löschen
-            oAlterel.REPORTING_WriteValue("Hubwagen.I", "OK")
+            oAlterel.REPORTING_WriteValue("Hubwagen.II", "OK")
             Assert.False(oAlterel.isValidReportingFile(sReport, sCourseID))
-            oAlterel.SignReportingFileWithTransfer("Hubwagen.I")
+            oAlterel.SignReportingFileWithTransfer("Hubwagen.II")
             Assert.True(oAlterel.isValidReportingFile(sReport, sCourseID))
             Assert.True(oAlterel.REPORTING_DeleteSection(True, "Betreuer"))
             Assert.Equal("weg", oAlterel.REPORTING_ReadValue("Notiz", "weg", "Betreuer"))

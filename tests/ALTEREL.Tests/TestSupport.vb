@@ -91,7 +91,8 @@ Public Class DialogAnswers
                 oForm.Controls.Find("InputTextBox", True).First().Text = sAnswer.Substring(0, sAnswer.IndexOf("=>"))
                 sAnswer = sAnswer.Substring(sAnswer.IndexOf("=>") + 2)
             End If
-            Dim oButton As Button = If(sAnswer Is Nothing, oButtons.First(), oButtons.First(Function(b) b.Visible AndAlso b.Text = sAnswer))
+            Dim oButton As Button = If(sAnswer Is Nothing, oButtons.First(), oButtons.FirstOrDefault(Function(b) b.Visible AndAlso b.Text = sAnswer))
+            If oButton Is Nothing Then Throw New InvalidOperationException("No button " & sAnswer & " in: " & String.Join(", ", oButtons.Where(Function(b) b.Visible).Select(Function(b) b.Text)))
             oButton.PerformClick()
         Next
     End Sub

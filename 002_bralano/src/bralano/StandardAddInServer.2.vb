@@ -337,7 +337,7 @@ Partial Public Class StandardAddInServer
 
                     cad44instance.sDebugPlace = "bRecordingData true"
                     ' The value is whole seconds since a fixed epoch, truncated to Integer.
-                    Dim iStartTime As Integer = Int(((DateTime.UtcNow - New DateTime(2023, 1, 1, 0, 0, 0)).TotalSeconds))
+                    Dim iStartTime As Integer = Int(((DateTime.UtcNow - New DateTime(1970, 1, 1, 0, 0, 0)).TotalSeconds))
                     oALTEREL4PropSet("Startzeit").Value = iStartTime
                     oALTEREL4PropSet("Gesamtzeit").Value = 0
                 Else
@@ -449,6 +449,7 @@ Partial Public Class StandardAddInServer
                         cad44instance.iAddinOpenSemaphore = -1
                         StopThisAfterMsgbox(DocumentObject, 1, False)
                     End If
+                    cad44instance.iAddinOpenSemaphore = Math.Max(cad44instance.iAddinOpenSemaphore - 1, 0)
                     Exit Sub
                 End If
             End If
@@ -457,7 +458,7 @@ Partial Public Class StandardAddInServer
             ' inside this handler, such as the Testat files below, run with a higher count and
             ' skip the check.
             If cad44instance.iAddinOpenSemaphore = 1 Then
-                If Not ApplicationAndProjectSettingsOK(DocumentObject) Then Exit Sub
+                If Not ApplicationAndProjectSettingsOK(DocumentObject) Then cad44instance.iAddinOpenSemaphore = cad44instance.iAddinOpenSemaphore - 1 : Exit Sub
             End If
 
 
@@ -501,6 +502,7 @@ Partial Public Class StandardAddInServer
                     Dim oDocType As Inventor.DocumentTypeEnum = DocumentObject.DocumentType
                     CType(DocumentObject, Inventor.Document).Close(False)
                     CreateDoc(sFilefullName, oDocType)
+                    cad44instance.iAddinOpenSemaphore = cad44instance.iAddinOpenSemaphore - 1
                     Exit Sub
                 End If
             Else
