@@ -2,8 +2,8 @@
 # Builds examples/InventorHost and runs it under Xvfb: the host plays Inventor for the bralano
 # add-in (stand-in application, add-in created through its ProgId, Activate, a small assembly in
 # the project folder, the button whose internal name is the first argument - default the help
-# button UIRibbonCAD44HELP -, Deactivate). The environment is run-example.sh's: shipped settings
-# (CAD44GIni, CAD44UIni), CAD44ROOT (default a folder in /tmp), the net/subst stand-ins on the
+# button UIRibbonCAD44HELP -, Deactivate). The environment is run-example.sh's: the shipped settings
+# (copied into CAD44ROOT, then CAD44GIni, CAD44UIni), CAD44ROOT (default a folder in /tmp), the net/subst stand-ins on the
 # PATH, HOME in CAD44ROOT for Mono's registry.
 # Dialogs would block the headless run: a background loop answers each visible window with Return
 # a few seconds after it appears (HOST_ANSWER_DELAY, default 2). HOST_SCREENSHOT=file.png keeps a
@@ -12,9 +12,11 @@ set -eu
 here="$(cd "$(dirname "$0")" && pwd)"
 root="$(dirname "$here")"
 
-export CAD44GIni="$root/001_ALTEREL/settings/ALTEREL.ini"
-export CAD44UIni="$root/001_ALTEREL/settings/Testat.ini"
 export CAD44ROOT="${CAD44ROOT:-${TMPDIR:-/tmp}/alterel-host}"
+# The add-in writes into both files (check records, a tutor's reference data): it works on copies in CAD44ROOT.
+mkdir -p "$CAD44ROOT"; cp "$root/001_ALTEREL/settings/ALTEREL.ini" "$root/001_ALTEREL/settings/Testat.ini" "$CAD44ROOT/"
+export CAD44GIni="$CAD44ROOT/ALTEREL.ini"
+export CAD44UIni="$CAD44ROOT/Testat.ini"
 export DRIVE_MAPPINGS="${DRIVE_MAPPINGS:-$here/ALTERELExample/Laufwerke.txt}"
 export PATH="$root/stubs/netuse:$root/stubs/subst:$PATH"
 export MONO_IOMAP=all

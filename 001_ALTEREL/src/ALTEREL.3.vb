@@ -440,7 +440,7 @@ Partial Public Class ALTEREL
                             If oProperty.Name = csHiddenVendorIDHost Then oProperty.Value = sHiddenIDSpaces & psPropValue : bWriten = True
                         Case csVisibleVendorID
                             If oProperty.Name = "Vendor" Then  ' "VendorId" does not work
-                                If areEqual(psPropertity, csDefaultCode) Then
+                                If areEqual(psPropValue, csDefaultCode) Then
                                     oProperty.Value = "" : bWriten = True
                                 Else
                                     oProperty.Value = psPropValue : bWriten = True

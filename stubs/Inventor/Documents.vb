@@ -64,7 +64,7 @@ Namespace Global.Inventor
         End Function
 
         Private Function Find(psName As String) As Document
-            Return Items.FirstOrDefault(Function(d) String.Equals(d.FullFileName, psName, StringComparison.OrdinalIgnoreCase))
+            Return Items.FirstOrDefault(Function(d) String.Equals(d.FullFileName.Replace("\", "/"), psName.Replace("\", "/"), StringComparison.OrdinalIgnoreCase))   '"/" and "\" alike, as on Windows
         End Function
 
         Private Sub Activate(poDoc As Document)

@@ -8,6 +8,7 @@ Partial Public Class StandardAddInServer
         Else
             If Not (m_inventorApplication.ActiveDocument.DocumentType = Inventor.DocumentTypeEnum.kAssemblyDocumentObject) And Not (m_inventorApplication.ActiveDocument.DocumentType = Inventor.DocumentTypeEnum.kPartDocumentObject) Then
                 cad44instance.CAD44MessageBox(cad44instance.GetText("Only_Assemblies_Or_Parts_Are_Handled", "Es werden nur Bauteile und -gruppen behandelt.", "", "", ""), 0, 0, "center", "center", 0, 0, "center", 0, "", "", "", -1, "")
+                Exit Sub
             End If
 
             Try
@@ -221,9 +222,12 @@ Partial Public Class StandardAddInServer
 
         If Not m_inventorApplication.ActiveDocument.DocumentType = Inventor.DocumentTypeEnum.kAssemblyDocumentObject Then
             cad44instance.CAD44MessageBox(cad44instance.GetText("Only_Assemblies_Are_Handled", "Es werden nur Baugruppen behandelt.", "", "", ""), 0, 0, "center", "center", 0, 0, "center", 0, "", "", "", -1, "")
+            Exit Sub
         End If
 
-        If PathesAndChecksOK("Component", m_inventorApplication.ActiveDocument, True, False, False) Then
+        ' Each listed fault adds its code to sGeometryErrors; then no "all OK" follows.
+        Dim sErrorsBefore As String = sGeometryErrors
+        If PathesAndChecksOK("Component", m_inventorApplication.ActiveDocument, True, False, False) And sGeometryErrors = sErrorsBefore Then
             cad44instance.CAD44MessageBox(cad44instance.GetText("All_Folders_OK", "Alle Dateien gehören zum Projekt", "", "", ""), 0, 0, "center", "center", 0, 0, "center", 0, "", "", "", -1, "")
         End If
 

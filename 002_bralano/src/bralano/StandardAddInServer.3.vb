@@ -363,12 +363,11 @@ Partial Public Class StandardAddInServer
                         ' project matches. The first match clears it.
                         Dim bEntryFound As Boolean = True
                         For iCounter = 1 To m_inventorApplication.DesignProjectManager.ActiveDesignProject.AppearanceLibraries.Count
-                            ' The expected file is column 6 followed by column 4 of the project
-                            ' table, compared in lowercase. For example, "c:\vorlagen\" and
-                            ' "lib.adsklib" give "c:\vorlagen\lib.adsklib".
-                            If cad44instance.areEqual(m_inventorApplication.DesignProjectManager.ActiveDesignProject.AppearanceLibraries(iCounter).LibraryFilename.ToLower, cad44instance.asProjects(cad44instance.iActiveProjectIndex, 6).ToLower & sTemp1.ToLower) Then
+                            ' The expected file is column 4 of the project table, which ALTEREL's
+                            ' loader has already made a full path; compared in lowercase.
+                            If cad44instance.areEqual(m_inventorApplication.DesignProjectManager.ActiveDesignProject.AppearanceLibraries(iCounter).LibraryFilename.ToLower, sTemp1) Then
                                 bEntryFound = False
-                                If Not cad44instance.areEqual(m_inventorApplication.DesignProjectManager.ActiveDesignProject.ActiveAppearanceLibrary.LibraryFilename.ToLower, cad44instance.asProjects(cad44instance.iActiveProjectIndex, 6).ToLower & sTemp1.ToLower) Then
+                                If Not cad44instance.areEqual(m_inventorApplication.DesignProjectManager.ActiveDesignProject.ActiveAppearanceLibrary.LibraryFilename.ToLower, sTemp1) Then
                                     bActualProjectOK = False
                                     iTest = cad44instance.CAD44MessageBox(cad44instance.GetText("Style_Library_Not_Active_IV",
                                                    "Die Darstellungsbibliothek " & sTemp1 & " ist nicht aktiv", sTemp1, "", ""), 0, 0, "center", "center", 0, 0, "block", 1, "", "", "", -1, "")

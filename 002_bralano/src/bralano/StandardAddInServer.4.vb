@@ -226,7 +226,7 @@ Partial Public Class StandardAddInServer
     End Function
 
     Public Sub CreateDoc(ByVal psFile As String, ByVal poDocumentType As Inventor.DocumentTypeEnum)
-        Dim oDocument As Inventor.PartDocument
+        Dim oDocument As Inventor.Document
         ' The third argument of Documents.Add opens the new document visibly. psFile is passed as
         ' the template file name.
         oDocument = m_inventorApplication.Documents.Add(poDocumentType, psFile, True)

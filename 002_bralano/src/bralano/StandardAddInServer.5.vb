@@ -1001,6 +1001,8 @@ EndConstraints:
             cad44instance.CAD44MessageBox(sPopup2, 0, 0, "center", "center", 0, 0, "center", 0, "", "", "", -1, "")
         End If
 
+        ' Missing or double items remain here, so the check is recorded NotOK whatever the user picks below.
+        WriteItemCheck(pbUserCheck, GetCheckFileName(sActualFile), GetProjectName(), psKind, "NotOK", "")
         'Exit sub if nothing else to be done
         If iAction = 2 Or iResAdditionalItems * iResFaultItems = 0 Then
 
