@@ -32,6 +32,7 @@ Module Program
         Dim oAddIn As ApplicationAddInServer = CreateObject("bralano.StandardAddInServer")
         oAddIn.Activate(New ApplicationAddInSite(oApp), True)
         BuildAssembly(oApp, sWorkspace)
+        OpenOutsideTheProject(oApp, sWorkspace)
 
         Console.WriteLine("Button " & sButton)
         oApp.CommandManager.ControlDefinitions(sButton).Execute()
@@ -60,6 +61,22 @@ Module Program
             .SolutionType = MateConstraintSolutionTypeEnum.kOpposedSolutionType})
         oAssembly.FullFileName = psWorkspace & "Platten.iam"
         oAssembly.Save()
+    End Sub
+
+    ''' <summary>
+    ''' Öffnet eine Kopie der Platte außerhalb des Projektordners (das Addin fragt nach dem
+    ''' Projektpfad) und zeigt einige ALTEREL-Eigenschaften der Baugruppe und der Kopie, so wie das
+    ''' Speichern sie geschrieben hat.
+    ''' </summary>
+    Private Sub OpenOutsideTheProject(poApp As InventorApplication, psWorkspace As String)
+        Dim sOutside As String = System.Environment.GetEnvironmentVariable("CAD44ROOT") & "\Ablage\Platte.ipt"
+        IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(sOutside.Replace("\", "/")))
+        IO.File.Copy(psWorkspace & "Platte.ipt", sOutside, True)
+        For Each oDoc As Document In {poApp.Documents.ItemByName(psWorkspace & "Platten.iam"), poApp.Documents.Open(sOutside)}
+            For Each sName As String In {"CAD44ID", "Fingerabdruck Datei", "Speicherungen", "Aenderungen", "Startzahl", "Komponenten", "Geometriefehler"}
+                Console.WriteLine(oDoc.FullFileName & ": " & sName & " = " & CStr(oDoc.PropertySets("ALTEREL")(sName).Value))
+            Next
+        Next
     End Sub
 
 End Module
