@@ -5,7 +5,8 @@ Module Program
     ''' <summary>
     ''' Übernimmt Inventors Teil für das Addin bralano: legt die Anwendung (Stand-in) an, setzt das
     ''' Projekt der mitgelieferten Einstellungen aktiv, erzeugt das Addin über seine ProgId wie
-    ''' Inventor, aktiviert es, baut eine kleine Baugruppe im Projektordner, führt den Button aus,
+    ''' Inventor, aktiviert es, baut eine kleine Baugruppe im Projektordner, öffnet eine Kopie der
+    ''' Platte außerhalb davon, führt den Button aus,
     ''' dessen interner Name auf der Befehlszeile steht (ohne Angabe die Hilfe), und deaktiviert
     ''' das Addin wieder.
     ''' </summary>
