@@ -96,6 +96,8 @@ Partial Public Class ALTEREL
     ''' </summary>
     Private Sub SetDefaults()
 
+        bSystemRecordingData = doDataCollect()      'Protokollieren erlaubt das System, ReadUserIniFile fragt den Teilnehmer
+
         ' Leere Dateinamen: ReadEnvironment bildet die Teilnehmer-INI nur, wenn noch keine gesetzt ist
         sGeneralIniFile = csEmpty
         sUserIniFile = csEmpty
