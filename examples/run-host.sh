@@ -6,8 +6,8 @@
 # (copied into CAD44ROOT, then CAD44GIni, CAD44UIni), CAD44ROOT (default a folder in /tmp), the net/subst stand-ins on the
 # PATH, HOME in CAD44ROOT for Mono's registry.
 # Dialogs would block the headless run: a background loop answers each visible window with Return
-# a few seconds after it appears (HOST_ANSWER_DELAY, default 2). HOST_SCREENSHOT=file.png keeps a
-# screenshot of the screen taken before the last answer.
+# a few seconds after it appears (HOST_ANSWER_DELAY, default 2). HOST_SCREENSHOT=shot.png keeps a
+# screenshot of each dialog before it is answered (shot-1.png, shot-2.png, ...).
 set -eu
 here="$(cd "$(dirname "$0")" && pwd)"
 root="$(dirname "$here")"
@@ -30,11 +30,11 @@ cd "$CAD44ROOT"
 export HOME="$CAD44ROOT" HOST_EXE="$here/InventorHost/bin/Debug/InventorHost.exe"
 exec xvfb-run -a bash -c '
   mono "$HOST_EXE" "$@" & host=$!
-  ( while kill -0 $host 2>/dev/null; do
+  ( n=0; while kill -0 $host 2>/dev/null; do
       for w in $(xdotool search --onlyvisible --maxdepth 1 --name "." 2>/dev/null); do
         echo "dialog: $(xdotool getwindowname $w 2>/dev/null)" >&2
         sleep "$HOST_ANSWER_DELAY"
-        [ -z "$HOST_SCREENSHOT" ] || import -window root "$HOST_SCREENSHOT"
+        n=$((n + 1)); [ -z "$HOST_SCREENSHOT" ] || import -window root "${HOST_SCREENSHOT%.png}-$n.png"
         xdotool windowfocus $w key Return 2>/dev/null || true
       done
       sleep 0.5

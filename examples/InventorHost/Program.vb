@@ -5,10 +5,9 @@ Module Program
     ''' <summary>
     ''' Übernimmt Inventors Teil für das Addin bralano: legt die Anwendung (Stand-in) an, setzt das
     ''' Projekt der mitgelieferten Einstellungen aktiv, erzeugt das Addin über seine ProgId wie
-    ''' Inventor, aktiviert es, baut eine kleine Baugruppe im Projektordner, öffnet eine Kopie der
-    ''' Platte außerhalb davon, führt den Button aus,
-    ''' dessen interner Name auf der Befehlszeile steht (ohne Angabe die Hilfe), und deaktiviert
-    ''' das Addin wieder.
+    ''' Inventor, aktiviert es, baut eine kleine Baugruppe im Projektordner, führt den Button aus,
+    ''' dessen interner Name auf der Befehlszeile steht (ohne Angabe die Hilfe), öffnet eine Kopie
+    ''' der Platte außerhalb des Projektordners und deaktiviert das Addin wieder.
     ''' </summary>
     Function Main(asArgs As String()) As Integer
         Dim sButton As String = If(asArgs.Length > 0, asArgs(0), "UIRibbonCAD44HELP")
@@ -33,10 +32,10 @@ Module Program
         Dim oAddIn As ApplicationAddInServer = CreateObject("bralano.StandardAddInServer")
         oAddIn.Activate(New ApplicationAddInSite(oApp), True)
         BuildAssembly(oApp, sWorkspace)
-        OpenOutsideTheProject(oApp, sWorkspace)
 
         Console.WriteLine("Button " & sButton)
-        oApp.CommandManager.ControlDefinitions(sButton).Execute()
+        oApp.CommandManager.ControlDefinitions(sButton).Execute()     'auf der aktiven Baugruppe Platten.iam
+        OpenOutsideTheProject(oApp, sWorkspace)
         oAddIn.Deactivate()
         Return 0
     End Function

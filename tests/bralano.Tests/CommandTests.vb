@@ -38,7 +38,8 @@ Public Class CommandTests
 
     ''' <summary>
     ''' Admin mode stays in force: nothing in the settings or the stand-in makes it true. The admin
-    ''' commands are tested from behind the check, by setting the library's flag after the start.
+    ''' commands are tested from behind the check: after the start, cad44instance.bAdminMode is set
+    ''' on the add-in's library instance, reached by reflection (its private field) in Start.
     ''' </summary>
     Private Sub Admin()
         oCad44.bAdminMode = True
@@ -48,7 +49,6 @@ Public Class CommandTests
     Private Function Click(psButton As String, ParamArray pasAnswers() As String) As List(Of String)
         Using oDialogs As New DialogAnswers(pasAnswers)
             oHost.oApp.CommandManager.ControlDefinitions(psButton).Execute()
-            Console.WriteLine("DBG " & psButton & ": " & String.Join(vbLf & "DBG ", oDialogs.asShown))
             Return oDialogs.asShown
         End Using
     End Function
