@@ -1,6 +1,5 @@
 Imports System.Net
 Imports System.Net.Sockets
-Imports System.Runtime.CompilerServices
 
 ''' <summary>
 ''' Starts the stand-in servers once for all communication tests, each on a free port of 127.0.0.1:
@@ -35,15 +34,11 @@ Public Class CommServers
         iSmtpPort = FreePort()
         iClosedPort = FreePort()
         oHomeServer = Start("mono", Quote(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "HomeServer.exe")) & " " & Quote(sHomeFolder) & " " & iHttpPort & " " & iFtpPort & " " & csUser & " " & csPassword)
-        oMailServer = Start("bash", Quote(Path.Combine(RepoDir(), "stubs", "MailServer", "start.sh")) & " " & Quote(sMailFolder) & " " & iSmtpPort & " " & csMailUser & " " & csPassword)
+        oMailServer = Start("bash", Quote(Path.Combine(SettingsEnvironment.RepoDir(), "stubs", "MailServer", "start.sh")) & " " & Quote(sMailFolder) & " " & iSmtpPort & " " & csMailUser & " " & csPassword)
         WaitForPort(iHttpPort, 30)
         WaitForPort(iFtpPort, 30)
         WaitForPort(iSmtpPort, 240)      'beim ersten Mal baut start.sh den Server
     End Sub
-
-    Public Shared Function RepoDir(<CallerFilePath> Optional sThisFile As String = "") As String
-        Return Path.GetFullPath(Path.Combine(Path.GetDirectoryName(sThisFile), "..", ".."))
-    End Function
 
     Private Shared Function Quote(s As String) As String
         Return """" & s & """"

@@ -10,58 +10,29 @@ Imports System.Text.RegularExpressions
 ''' </summary>
 <Collection("Heimserver")>
 Public Class CommTests
-    Implements IDisposable
+    Inherits SettingsEnvironment
 
     Private ReadOnly oServers As CommServers
-    Private ReadOnly sRoot As String = Path.Combine(Path.GetTempPath(), "alterel-comm-" & Guid.NewGuid().ToString("N"))
-    Private ReadOnly sIniFile As String
     Private ReadOnly sOutbox As String
-    Private ReadOnly dicSaved As New Dictionary(Of String, String)
     Private ReadOnly asMessages As New List(Of String)
 
+    ''' <summary>Copies of the settings; xdg-open (stand-in, beside MailClient.exe) on the PATH for SendMail type 0.</summary>
     Public Sub New(poServers As CommServers)
+        MyBase.New(True, "alterel-comm-", AppDomain.CurrentDomain.BaseDirectory & ":")
         oServers = poServers
-        Dim sRepo As String = CommServers.RepoDir()
-        Dim sSettings As String = Path.Combine(sRoot, "settings")
-        Directory.CreateDirectory(sSettings)
-        sIniFile = Path.Combine(sSettings, "ALTEREL.ini")
-        File.Copy(Path.Combine(sRepo, "001_ALTEREL", "settings", "ALTEREL.ini"), sIniFile)
-        File.Copy(Path.Combine(sRepo, "001_ALTEREL", "settings", "Testat.ini"), Path.Combine(sSettings, "Testat.ini"))
-        File.WriteAllText(Path.Combine(sRoot, "Laufwerke.txt"), "T: \\cad44srv\alterel" & vbLf & "H: T:\home" & vbLf)
         sOutbox = Path.Combine(sRoot, "postausgang")
-        SetEnv("CAD44GIni", sIniFile)
-        SetEnv("CAD44UIni", Path.Combine(sSettings, "Testat.ini"))
-        SetEnv("CAD44ROOT", sRoot)
-        SetEnv("DRIVE_MAPPINGS", Path.Combine(sRoot, "Laufwerke.txt"))
         SetEnv("Appdata", Path.Combine(sRoot, "appdata"))
         SetEnv("MAILCLIENT_OUTBOX", sOutbox)
-        ' net/subst stand-ins for the start, xdg-open (stand-in, beside MailClient.exe) for SendMail type 0
-        SetEnv("PATH", Path.Combine(sRepo, "stubs", "netuse") & ":" & Path.Combine(sRepo, "stubs", "subst") & ":" & AppDomain.CurrentDomain.BaseDirectory & ":" & Environment.GetEnvironmentVariable("PATH"))
-    End Sub
-
-    Private Sub SetEnv(sName As String, sValue As String)
-        If Not dicSaved.ContainsKey(sName) Then dicSaved(sName) = Environment.GetEnvironmentVariable(sName)
-        Environment.SetEnvironmentVariable(sName, sValue)
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        For Each kv In dicSaved
-            Environment.SetEnvironmentVariable(kv.Key, kv.Value)
-        Next
-        Try
-            Directory.Delete(sRoot, True)
-        Catch
-        End Try
     End Sub
 
     ''' <summary>Starts ALTEREL; each "Key=Value" first replaces that line of the INI copy.</summary>
     Private Function StartALTEREL(ParamArray asSettings() As String) As Global.ALTEREL.ALTEREL
-        Dim sIni As String = File.ReadAllText(sIniFile)
+        Dim sIni As String = File.ReadAllText(sGeneralIni)
         For Each sSetting As String In asSettings
             Dim sKey As String = sSetting.Substring(0, sSetting.IndexOf("="c))
             sIni = Regex.Replace(sIni, "(?m)^" & Regex.Escape(sKey) & "=.*$", sSetting)
         Next
-        File.WriteAllText(sIniFile, sIni)
+        File.WriteAllText(sGeneralIni, sIni)
         Dim oALTEREL As New Global.ALTEREL.ALTEREL(New ReadOnlyCollection(Of String)({"/addin"}), "bralano")
         Assert.True(oALTEREL.bInitOK)
         Return oALTEREL
@@ -266,8 +237,8 @@ Public Class CommTests
     <Fact>
     Public Sub UpdateCAD44INIUpdatesALTERELiniAndKeepsTheOldOne()
         Dim oALTEREL As Global.ALTEREL.ALTEREL = StartALTEREL("UpdateCAD44INI=Y")
-        oALTEREL.INI_WriteValue("Intern", "INI-Version", "1", sIniFile)
-        oALTEREL.INI_WriteValue("Installation", "AllUserInstallation", "N", sIniFile)
+        oALTEREL.INI_WriteValue("Intern", "INI-Version", "1", sGeneralIni)
+        oALTEREL.INI_WriteValue("Installation", "AllUserInstallation", "N", sGeneralIni)
         SetTransfer(oALTEREL, "CommCAD44INIUpdate", HomeServer("HTTP"))
         File.WriteAllText(Path.Combine(oServers.sHomeFolder, "CAD44version-Hubwagen44.ini"), "[Intern]" & vbCrLf & "INI-Version=2" & vbCrLf)
         File.WriteAllText(Path.Combine(oServers.sHomeFolder, "CAD44current-Hubwagen44.ini"),
@@ -279,15 +250,15 @@ Public Class CommTests
         Assert.True(Answered(Function() oALTEREL.UpdateCAD44INI()))
 
         Assert.Equal(2, oALTEREL.iActualCAD44INIversion)
-        Dim sOld As String = Path.Combine(Path.GetDirectoryName(sIniFile), "ALTEREL.1")
+        Dim sOld As String = Path.Combine(Path.GetDirectoryName(sGeneralIni), "ALTEREL.1")
         Assert.Equal("1", oALTEREL.INI_ReadValue("Intern", "INI-Version", "", sOld))
-        Assert.Equal("2", oALTEREL.INI_ReadValue("Intern", "INI-Version", "", sIniFile))
-        Assert.Equal("Neue Fassung", oALTEREL.INI_ReadValue("Texte", "Kurs_Willkommen", "", sIniFile))
-        Assert.Equal("3", oALTEREL.INI_ReadValue("Umgebung-PPS", "TutorRequestMode", "", sIniFile))
+        Assert.Equal("2", oALTEREL.INI_ReadValue("Intern", "INI-Version", "", sGeneralIni))
+        Assert.Equal("Neue Fassung", oALTEREL.INI_ReadValue("Texte", "Kurs_Willkommen", "", sGeneralIni))
+        Assert.Equal("3", oALTEREL.INI_ReadValue("Umgebung-PPS", "TutorRequestMode", "", sGeneralIni))
         ' übernommen: die gelisteten Schlüssel und [Installation] der installierten Fassung
-        Assert.Equal("%CAD44ROOT%\home\", oALTEREL.INI_ReadValue("Umgebung-PPS", "CompleteHomePath", "", sIniFile))
-        Assert.Equal(HomeServer("HTTP"), oALTEREL.INI_ReadValue("Kommunikation-PPS", "CommCAD44INIUpdate", "", sIniFile))
-        Assert.Equal("N", oALTEREL.INI_ReadValue("Installation", "AllUserInstallation", "", sIniFile))
+        Assert.Equal("%CAD44ROOT%\home\", oALTEREL.INI_ReadValue("Umgebung-PPS", "CompleteHomePath", "", sGeneralIni))
+        Assert.Equal(HomeServer("HTTP"), oALTEREL.INI_ReadValue("Kommunikation-PPS", "CommCAD44INIUpdate", "", sGeneralIni))
+        Assert.Equal("N", oALTEREL.INI_ReadValue("Installation", "AllUserInstallation", "", sGeneralIni))
         Assert.Empty(asMessages)
     End Sub
 
@@ -295,8 +266,8 @@ Public Class CommTests
     Public Sub DownloadScreenChoiceIsDownloadedAndUnpacked()
         Dim oALTEREL As Global.ALTEREL.ALTEREL = StartALTEREL()
         SetTransfer(oALTEREL, "CommDownloadLink", HomeServer("HTTP"))
-        oALTEREL.INI_WriteValue("Downloads", "Download01", "Kursplan.txt;N;", sIniFile)
-        oALTEREL.INI_WriteValue("Downloads", "Download02", "Vorlagen44.zip;Y;%CompleteHomePath%Vorlagen44", sIniFile)
+        oALTEREL.INI_WriteValue("Downloads", "Download01", "Kursplan.txt;N;", sGeneralIni)
+        oALTEREL.INI_WriteValue("Downloads", "Download02", "Vorlagen44.zip;Y;%CompleteHomePath%Vorlagen44", sGeneralIni)
         File.WriteAllText(Path.Combine(oServers.sHomeFolder, "Kursplan.txt"), "Plan")
         Dim sZip As String = Path.Combine(oServers.sHomeFolder, "Vorlagen44.zip")
         If Not File.Exists(sZip) Then

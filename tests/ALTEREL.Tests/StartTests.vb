@@ -1,44 +1,14 @@
 Imports System.Collections.ObjectModel
-Imports System.Runtime.CompilerServices
 
 ''' <summary>
 ''' Start of ALTEREL as the add-in does it (New ALTEREL(args, caller)) from the shipped settings in
 ''' 001_ALTEREL/settings, with CAD44ROOT in a folder of its own and the net/subst stand-ins on the PATH.
 ''' </summary>
 Public Class StartTests
-    Implements IDisposable
-
-    Private ReadOnly sRoot As String = Path.Combine(Path.GetTempPath(), "alterel-start-" & Guid.NewGuid().ToString("N"))
-    Private ReadOnly dicSaved As New Dictionary(Of String, String)
+    Inherits SettingsEnvironment
 
     Public Sub New()
-        Dim sRepo As String = RepoDir()
-        Directory.CreateDirectory(sRoot)
-        File.WriteAllText(Path.Combine(sRoot, "Laufwerke.txt"), "T: \\cad44srv\alterel" & vbLf & "H: T:\home" & vbLf)
-        SetEnv("CAD44GIni", Path.Combine(sRepo, "001_ALTEREL", "settings", "ALTEREL.ini"))
-        SetEnv("CAD44UIni", Path.Combine(sRepo, "001_ALTEREL", "settings", "Testat.ini"))
-        SetEnv("CAD44ROOT", sRoot)
-        SetEnv("DRIVE_MAPPINGS", Path.Combine(sRoot, "Laufwerke.txt"))
-        SetEnv("PATH", Path.Combine(sRepo, "stubs", "netuse") & ":" & Path.Combine(sRepo, "stubs", "subst") & ":" & Environment.GetEnvironmentVariable("PATH"))
-    End Sub
-
-    Private Shared Function RepoDir(<CallerFilePath> Optional sThisFile As String = "") As String
-        Return Path.GetFullPath(Path.Combine(Path.GetDirectoryName(sThisFile), "..", ".."))
-    End Function
-
-    Private Sub SetEnv(sName As String, sValue As String)
-        If Not dicSaved.ContainsKey(sName) Then dicSaved(sName) = Environment.GetEnvironmentVariable(sName)
-        Environment.SetEnvironmentVariable(sName, sValue)
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        For Each kv In dicSaved
-            Environment.SetEnvironmentVariable(kv.Key, kv.Value)
-        Next
-        Try
-            Directory.Delete(sRoot, True)
-        Catch
-        End Try
+        MyBase.New(False, "alterel-start-")
     End Sub
 
     <Fact>

@@ -1,5 +1,4 @@
 Imports Inventor
-Imports System.Reflection
 
 ''' <summary>
 ''' The participant's checks (components, construction elements, constraints, all) from their
@@ -8,39 +7,7 @@ Imports System.Reflection
 ''' copies of the shipped settings in the fixture's folder (the checks record into Testat.ini).
 ''' </summary>
 Public Class CheckTests
-    Implements IDisposable
-
-    Private ReadOnly oHost As New HostFixture
-    Private oCad44 As Global.ALTEREL.ALTEREL
-    Private oServer As Object
-    Private oAssembly As Document
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        oHost.Dispose()
-    End Sub
-
-    ''' <summary>Copies ALTEREL.ini and Testat.ini into the fixture's folder, activates the add-in, builds the assembly.</summary>
-    Private Sub Start()
-        For Each sVariable As String In {"CAD44GIni", "CAD44UIni"}
-            Dim sCopy As String = Path.Combine(oHost.sRoot, sVariable & ".ini")
-            IO.File.Copy(System.Environment.GetEnvironmentVariable(sVariable), sCopy)
-            System.Environment.SetEnvironmentVariable(sVariable, sCopy)
-        Next
-        oServer = oHost.Activate()
-        oCad44 = oServer.GetType().GetField("cad44instance", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(oServer)
-        With oHost.oApp.DesignProjectManager.ActiveDesignProject   'the project's appearance library, as examples/InventorHost sets it
-            .ActiveAppearanceLibrary = .AppearanceLibraries.Add(New AssetLibrary With {.DisplayName = "Farben44", .LibraryFilename = oHost.sRoot & "\home\Vorlagen44\Farben44.adsklib"})
-        End With
-        oAssembly = oHost.BuildAssembly()
-    End Sub
-
-    ''' <summary>Runs the button and answers its dialogs (see CheckDialogs); returns what they showed.</summary>
-    Private Function Click(psButton As String, ParamArray pasAnswers() As String) As List(Of String)
-        Using oDialogs As New CheckDialogs(pasAnswers)
-            oHost.oApp.CommandManager.ControlDefinitions(psButton).Execute()
-            Return oDialogs.asShown
-        End Using
-    End Function
+    Inherits AssemblyTests
 
     ''' <summary>The check record of Platten.iam: "Komponenten;Konstruktionselemente;Beziehungen;".</summary>
     Private Function Record() As String
@@ -223,50 +190,5 @@ Public Class CheckTests
         Expect("Komponenten:Plattena_zb.c.iam", "platte#1;part;Grounded@(0|0|0);;;", "platte#2;part;;;;")
         Assert.Matches("(?s)früheren Version a .*Diese Version ist erreicht, die letzte Version ist c.*Komponente-Test erfolgreich", Click("UIRibbonCAD44CCO").Last())
     End Sub
-
-    ''' <summary>
-    ''' Answers the dialogs a check opens (a timer on the test's thread): each gets the next answer,
-    ''' the text of the button to click ("" or none left: its accept button). asShown keeps a message
-    ''' box's text, and for a tabbed suggestion dialog its title and per tab "tab: expected values".
-    ''' </summary>
-    Private Class CheckDialogs
-        Implements IDisposable
-
-        Public ReadOnly asShown As New List(Of String)
-        Private ReadOnly qAnswers As Queue(Of String)
-        Private ReadOnly oHandled As New HashSet(Of Form)
-        Private ReadOnly oTimer As New Timer With {.Interval = 100}
-
-        Public Sub New(pasAnswers() As String)
-            qAnswers = New Queue(Of String)(pasAnswers)
-            AddHandler oTimer.Tick, AddressOf Answer
-            oTimer.Start()
-        End Sub
-
-        Private Shared Function AllControls(poParent As Control) As IEnumerable(Of Control)
-            Return poParent.Controls.Cast(Of Control).SelectMany(Function(c) {c}.Concat(AllControls(c)))
-        End Function
-
-        Private Sub Answer(sender As Object, e As EventArgs)
-            For Each oForm As Form In System.Windows.Forms.Application.OpenForms.Cast(Of Form).ToList()
-                If Not oForm.Visible OrElse Not oHandled.Add(oForm) Then Continue For
-                Dim aoTabs As TabPage() = AllControls(oForm).OfType(Of TabPage).ToArray()
-                If aoTabs.Length = 0 Then
-                    asShown.Add(String.Join("", AllControls(oForm).Where(Function(c) c.Name.StartsWith("Message") And c.Visible).Select(Function(c) c.Text)))
-                Else
-                    asShown.Add(oForm.Text & String.Concat(aoTabs.Select(Function(t) vbLf & t.Text & ": " &
-                        String.Join("|", AllControls(t).Where(Function(c) c.Name.StartsWith("Expected") And c.Name <> "ExpectedLabel" And c.Text <> "").Select(Function(c) c.Text)))))
-                End If
-                Dim sAnswer As String = If(qAnswers.Count > 0, qAnswers.Dequeue(), "")
-                Dim oButton As Button = If(sAnswer = "", CType(oForm.AcceptButton, Button), AllControls(oForm).OfType(Of Button).First(Function(b) b.Visible And b.Text = sAnswer))
-                oButton.PerformClick()
-            Next
-        End Sub
-
-        Public Sub Dispose() Implements IDisposable.Dispose
-            oTimer.Stop()
-            oTimer.Dispose()
-        End Sub
-    End Class
 
 End Class

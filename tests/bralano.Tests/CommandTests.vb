@@ -1,5 +1,4 @@
 Imports Inventor
-Imports System.Reflection
 
 ''' <summary>
 ''' The add-in's other commands from their buttons through the stand-in's Execute on the fixture's
@@ -9,31 +8,12 @@ Imports System.Reflection
 ''' The admin commands sit behind bAdminMode: a test sets it after the start (Admin()).
 ''' </summary>
 Public Class CommandTests
-    Implements IDisposable
+    Inherits AssemblyTests
 
-    Private ReadOnly oHost As New HostFixture
-    Private oCad44 As Global.ALTEREL.ALTEREL
-    Private oServer As Object
-    Private oAssembly As Document
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        oHost.Dispose()
-    End Sub
-
-    ''' <summary>Copies ALTEREL.ini and Testat.ini into the fixture's folder, activates the add-in, builds the assembly.</summary>
-    Private Sub Start()
+    ''' <summary>Start with the folder home\Service44 made first.</summary>
+    Protected Overrides Sub Start()
         IO.Directory.CreateDirectory(oHost.sRoot & "/home/Service44")
-        For Each sVariable As String In {"CAD44GIni", "CAD44UIni"}
-            Dim sCopy As String = Path.Combine(oHost.sRoot, sVariable & ".ini")
-            IO.File.Copy(System.Environment.GetEnvironmentVariable(sVariable), sCopy)
-            System.Environment.SetEnvironmentVariable(sVariable, sCopy)
-        Next
-        oServer = oHost.Activate()
-        oCad44 = oServer.GetType().GetField("cad44instance", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(oServer)
-        With oHost.oApp.DesignProjectManager.ActiveDesignProject
-            .ActiveAppearanceLibrary = .AppearanceLibraries.Add(New AssetLibrary With {.DisplayName = "Farben44", .LibraryFilename = oHost.sRoot & "\home\Vorlagen44\Farben44.adsklib"})
-        End With
-        oAssembly = oHost.BuildAssembly()
+        MyBase.Start()
     End Sub
 
     ''' <summary>
@@ -44,14 +24,6 @@ Public Class CommandTests
     Private Sub Admin()
         oCad44.bAdminMode = True
     End Sub
-
-    ''' <summary>Runs the button and answers its dialogs (DialogAnswers); returns the texts they showed.</summary>
-    Private Function Click(psButton As String, ParamArray pasAnswers() As String) As List(Of String)
-        Using oDialogs As New DialogAnswers(pasAnswers)
-            oHost.oApp.CommandManager.ControlDefinitions(psButton).Execute()
-            Return oDialogs.asShown
-        End Using
-    End Function
 
     ''' <summary>The entries of a section of the (copied) ALTEREL.ini, "key=value" (INI_ReadSection keeps each one's closing NUL).</summary>
     Private Function Section(psSection As String) As String()

@@ -1,6 +1,4 @@
 Imports Inventor
-Imports System.Reflection
-Imports System.Text.RegularExpressions
 
 ''' <summary>
 ''' The add-in's document events (save, new, open) as the stand-in raises them, then the rules behind
@@ -18,19 +16,9 @@ Public Class EventTests
         oHost.Dispose()
     End Sub
 
-    ''' <summary>Copies ALTEREL.ini and Testat.ini, replaces the lines "Key=..." of pasSettings, activates the add-in.</summary>
+    ''' <summary>Starts the add-in on copies of ALTEREL.ini and Testat.ini with the lines "Key=..." of pasSettings replaced.</summary>
     Private Sub Start(ParamArray pasSettings() As String)
-        For Each sVariable As String In {"CAD44GIni", "CAD44UIni"}
-            Dim sText As String = IO.File.ReadAllText(System.Environment.GetEnvironmentVariable(sVariable))
-            For Each sSetting As String In pasSettings
-                sText = Regex.Replace(sText, "(?m)^" & sSetting.Split("="c)(0) & "=[^\r\n]*", sSetting)
-            Next
-            Dim sCopy As String = Path.Combine(oHost.sRoot, sVariable & ".ini")
-            IO.File.WriteAllText(sCopy, sText)
-            System.Environment.SetEnvironmentVariable(sVariable, sCopy)
-        Next
-        oHost.Activate()
-        oCad44 = oHost.oAddIn.GetType().GetField("cad44instance", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(oHost.oAddIn)
+        oCad44 = oHost.StartOnCopies(pasSettings)
     End Sub
 
     Private ReadOnly Property oDocs As Documents

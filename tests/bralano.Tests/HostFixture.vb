@@ -1,33 +1,24 @@
-Imports System.Runtime.CompilerServices
+Imports System.Reflection
+Imports System.Text.RegularExpressions
 Imports Inventor
 
 ''' <summary>
 ''' Inventor's part for the bralano tests, as examples/InventorHost plays it: ALTEREL's settings
-''' environment (shipped settings, CAD44ROOT in a folder of its own, the net/subst stand-ins on the
-''' PATH), the stand-in application with the project Hubwagen44 of the shipped settings active, the
-''' add-in created from its ProgId and activated, and a small saved assembly. Dispose deactivates the
+''' environment (SettingsEnvironment on the shipped settings themselves, until StartOnCopies), the
+''' stand-in application with the project Hubwagen44 of the shipped settings active, the add-in
+''' created from its ProgId and activated, and a small saved assembly. Dispose deactivates the
 ''' add-in, restores the environment and deletes the folder.
 ''' </summary>
 Public Class HostFixture
-    Implements IDisposable
+    Inherits SettingsEnvironment
 
-    Public ReadOnly sRoot As String = Path.Combine(Path.GetTempPath(), "bralano-host-" & Guid.NewGuid().ToString("N"))
     ''' <summary>Project folder of Hubwagen44 (type T: home folder under CAD44ROOT), as ALTEREL builds it.</summary>
     Public ReadOnly sWorkspace As String = sRoot & "\home\Hubwagen44\"
     Public ReadOnly oApp As New InventorApplication With {.UserName = "Anna"}   'Vorname in Testat.ini
     Public oAddIn As ApplicationAddInServer
-    Private ReadOnly dicSaved As New Dictionary(Of String, String)
 
     Public Sub New()
-        Dim sRepo As String = RepoDir()
-        Directory.CreateDirectory(sRoot)
-        IO.File.WriteAllText(Path.Combine(sRoot, "Laufwerke.txt"), "T: \\cad44srv\alterel" & vbLf & "H: T:\home" & vbLf)
-        SetEnv("CAD44GIni", Path.Combine(sRepo, "001_ALTEREL", "settings", "ALTEREL.ini"))
-        SetEnv("CAD44UIni", Path.Combine(sRepo, "001_ALTEREL", "settings", "Testat.ini"))
-        SetEnv("CAD44ROOT", sRoot)
-        SetEnv("DRIVE_MAPPINGS", Path.Combine(sRoot, "Laufwerke.txt"))
-        SetEnv("PATH", Path.Combine(sRepo, "stubs", "netuse") & ":" & Path.Combine(sRepo, "stubs", "subst") & ":" & System.Environment.GetEnvironmentVariable("PATH"))
-
+        MyBase.New(False, "bralano-host-")
         Directory.CreateDirectory(sWorkspace)
         With oApp.DesignProjectManager.ActiveDesignProject
             .Name = "Hubwagen44"
@@ -40,15 +31,6 @@ Public Class HostFixture
         End With
     End Sub
 
-    Private Shared Function RepoDir(<CallerFilePath> Optional sThisFile As String = "") As String
-        Return Path.GetFullPath(Path.Combine(Path.GetDirectoryName(sThisFile), "..", ".."))
-    End Function
-
-    Private Sub SetEnv(sName As String, sValue As String)
-        If Not dicSaved.ContainsKey(sName) Then dicSaved(sName) = System.Environment.GetEnvironmentVariable(sName)
-        System.Environment.SetEnvironmentVariable(sName, sValue)
-    End Sub
-
     ''' <summary>Creates the add-in from its ProgId, as Inventor does, and activates it (FirstTime).</summary>
     Public Function Activate() As ApplicationAddInServer
         oAddIn = CreateObject("bralano.StandardAddInServer")
@@ -57,11 +39,34 @@ Public Class HostFixture
     End Function
 
     ''' <summary>
-    ''' Part Platte.ipt and assembly Platten.iam (two occurrences of the part, a mate between their
-    ''' XY planes), both saved in the project folder; the assembly stays active. Dialogs the add-in
+    ''' Writes copies of ALTEREL.ini and Testat.ini into the folder (each "Key=Value" of pasSettings
+    ''' replacing that line), points CAD44GIni/CAD44UIni at them, activates the add-in (Activate) and
+    ''' returns its library instance, the private field cad44instance.
+    ''' </summary>
+    Public Function StartOnCopies(ParamArray pasSettings() As String) As Global.ALTEREL.ALTEREL
+        For Each sVariable As String In {"CAD44GIni", "CAD44UIni"}
+            Dim sText As String = IO.File.ReadAllText(System.Environment.GetEnvironmentVariable(sVariable))
+            For Each sSetting As String In pasSettings
+                sText = Regex.Replace(sText, "(?m)^" & sSetting.Split("="c)(0) & "=[^\r\n]*", sSetting)
+            Next
+            Dim sCopy As String = Path.Combine(sRoot, sVariable & ".ini")
+            IO.File.WriteAllText(sCopy, sText)
+            SetEnv(sVariable, sCopy)
+        Next
+        Activate()
+        Return oAddIn.GetType().GetField("cad44instance", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(oAddIn)
+    End Function
+
+    ''' <summary>
+    ''' The project's appearance library Farben44 (as examples/InventorHost sets it), then part
+    ''' Platte.ipt and assembly Platten.iam (two occurrences of the part, a mate between their XY
+    ''' planes), both saved in the project folder; the assembly stays active. Dialogs the add-in
     ''' opens on the way are answered.
     ''' </summary>
     Public Function BuildAssembly() As Document
+        With oApp.DesignProjectManager.ActiveDesignProject
+            .ActiveAppearanceLibrary = .AppearanceLibraries.Add(New AssetLibrary With {.DisplayName = "Farben44", .LibraryFilename = sRoot & "\home\Vorlagen44\Farben44.adsklib"})
+        End With
         Dim oAssembly As Document = Nothing
         AnswerDialogs(Sub()
                           Dim oPart As Document = oApp.Documents.Add(DocumentTypeEnum.kPartDocumentObject)
@@ -105,15 +110,42 @@ Public Class HostFixture
         Return iClosed
     End Function
 
-    Public Sub Dispose() Implements IDisposable.Dispose
+    Public Overrides Sub Dispose()
         If oAddIn IsNot Nothing Then oAddIn.Deactivate()
-        For Each kv In dicSaved
-            System.Environment.SetEnvironmentVariable(kv.Key, kv.Value)
-        Next
-        Try
-            Directory.Delete(sRoot, True)
-        Catch
-        End Try
+        MyBase.Dispose()
     End Sub
+
+End Class
+
+''' <summary>
+''' Base of the test classes that run the add-in's buttons on the fixture's assembly: a HostFixture
+''' of their own (disposed with the test), Start and Click.
+''' </summary>
+Public MustInherit Class AssemblyTests
+    Implements IDisposable
+
+    Protected ReadOnly oHost As New HostFixture
+    Protected oCad44 As Global.ALTEREL.ALTEREL
+    Protected oServer As Object
+    Protected oAssembly As Document
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        oHost.Dispose()
+    End Sub
+
+    ''' <summary>Starts the add-in on copies of ALTEREL.ini and Testat.ini in the fixture's folder, builds the assembly.</summary>
+    Protected Overridable Sub Start()
+        oCad44 = oHost.StartOnCopies()
+        oServer = oHost.oAddIn
+        oAssembly = oHost.BuildAssembly()
+    End Sub
+
+    ''' <summary>Runs the button and answers its dialogs (DialogAnswers); returns the texts they showed.</summary>
+    Protected Function Click(psButton As String, ParamArray pasAnswers() As String) As List(Of String)
+        Using oDialogs As New DialogAnswers(pasAnswers)
+            oHost.oApp.CommandManager.ControlDefinitions(psButton).Execute()
+            Return oDialogs.asShown
+        End Using
+    End Function
 
 End Class
