@@ -29,6 +29,7 @@ Partial Public Class ALTEREL
         FillArray("Vergebene-" & sCourseType, asPossibleCertificates, "", 0, True)
         FillArray("Level-" & sCourseType, asLevels, "", 0, True)
         FillArray("AndererPartner-" & sCourseType, asProjectsWithOtherPartner, "", 0, True)
+        bOtherPartnerPossible = asProjectsWithOtherPartner.GetUpperBound(0) > -1       'Projekte, die mit einem anderen Partner bearbeitet werden können
         ' This must follow the level FillArray, because the second dimension is sized from
         ' asLevels. ReDim clears every flag before the loop sets it.
         ReDim abCertificateLevels(asCertificates.GetUpperBound(0), asLevels.GetUpperBound(0))

@@ -79,4 +79,24 @@ Public Class ParticipantTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' Anderer Partner: ein Projekt aus [AndererPartner-Kurstyp] wird mit dem Partner (und Pfad)
+    ''' aus [Teilnehmer] Project:&lt;Projekt&gt; bearbeitet, die übrigen mit dem eigenen Partner.
+    ''' </summary>
+    <Fact>
+    Public Sub OtherPartnerForListedProjects()
+        Using oSettings As New ShippedSettings
+            Dim oAlterel As Global.ALTEREL.ALTEREL = oSettings.Start()
+            Assert.True(oAlterel.isOtherPartnerPossible("Hubwagen45"))      'mitgeliefert: [AndererPartner-Hubwagen] Projekt01=Hubwagen45
+            Assert.Equal("1", oAlterel.OtherPartner("Hubwagen45"))
+            oAlterel.INI_WriteValue("Teilnehmer", "Project:Hubwagen45", "3;" & oSettings.sRoot & "\partner3", oSettings.sUserIni)
+            oAlterel = oSettings.Start()
+            Assert.True(oAlterel.isOtherPartnerPossible("Hubwagen45"))
+            Assert.Equal("3", oAlterel.OtherPartner("Hubwagen45"))
+            Assert.Equal(oSettings.sRoot & "\partner3\", oAlterel.OtherPartnerPath("x\", "Hubwagen45"))
+            Assert.False(oAlterel.isOtherPartnerPossible("Hubwagen44"))
+            Assert.Equal("1", oAlterel.OtherPartner("Hubwagen44"))
+        End Using
+    End Sub
+
 End Class
