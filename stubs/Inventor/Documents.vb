@@ -188,7 +188,7 @@ Namespace Global.Inventor
             bDirty = True
         End Sub
 
-        ''' <summary>Raises OnSaveDocument kBefore, writes the file (new RevisionId, FileSaveCounter + 1), raises kAfter.</summary>
+        ''' <summary>Raises OnSaveDocument kBefore, writes the file (new RevisionId, FileSaveCounter + 1, RecentChanges 0), raises kAfter.</summary>
         Public Sub Save()
             If String.IsNullOrEmpty(FullFileName) Then Throw New InvalidOperationException("The document has no file name")
             Dim oContext As New NameValueMap
@@ -197,6 +197,7 @@ Namespace Global.Inventor
             If oDocuments IsNot Nothing Then oDocuments.App.ApplicationEvents.RaiseOnSaveDocument(Me, EventTimingEnum.kBefore, oContext)
             FileSaveCounter += 1
             RevisionId = NewGuid()
+            RecentChanges = 0                  'a saved document is clean: its changes count from here
             WriteFile()
             bDirty = False
             If oDocuments IsNot Nothing Then oDocuments.App.ApplicationEvents.RaiseOnSaveDocument(Me, EventTimingEnum.kAfter, oContext)

@@ -173,9 +173,9 @@ Public Class EventTests
 
     <Fact>
     Public Sub WriteExportDocumentCountsChangesAndTimeSinceTheLastSave()
-        Start()
-        ' ALTEREL reads the system side of recording (bSystemRecordingData) from no setting: on after the start
-        oCad44.bRecordingData = True
+        ' Recording needs the participant's consent (the system side comes from doDataCollect)
+        Start("DatenProtokollieren=Y")
+        Assert.True(oCad44.bRecordingData)
         Dim oPart As Document
         Using oDialogs As New DialogAnswers()
             ' Through the events: new (Startzeit now), one change, save: Gesamtzeit is the seconds since
@@ -185,6 +185,11 @@ Public Class EventTests
             oPart.Save()
         End Using
         Assert.InRange(CLng(Prop(oPart, "Gesamtzeit")), 0, 60)
+        ' A second save counts only the changes since the first one
+        Dim iChanges As Integer = CInt(Prop(oPart, "Aenderungen"))
+        oPart.Changed()
+        oPart.Save()
+        Assert.Equal(CStr(iChanges + 1), Prop(oPart, "Aenderungen"))
 
         ' The rule: Aenderungen + RecentChanges - Startzahl, Gesamtzeit + now - Startzeit, Startzahl back to 0
         Dim dNow As Double = (DateTime.UtcNow - New DateTime(1970, 1, 1)).TotalSeconds
