@@ -177,29 +177,11 @@ Partial Public Class ALTEREL
         dTolerableVariation = dSignificantVariation
         dTruncDouble = 10 ^ -ciTrunc
 
-        ' Farben
-        colLightNotShown = System.Drawing.Color.LightGray
-        colDarkNotShown = System.Drawing.Color.DarkGray
+        ' Farben (Listen der iProperties, Abweichungen in den Prüfdialogen)
         colLightShown = System.Drawing.Color.LightSteelBlue
         colDarkShown = System.Drawing.Color.SteelBlue
-        colLightTestNotOK = System.Drawing.Color.LightSalmon
-        colDarkTestNotOK = System.Drawing.Color.Salmon
-        colLightTestOK = System.Drawing.Color.LightGreen
-        colDarkTestOK = System.Drawing.Color.MediumSeaGreen
-        colPartner1 = System.Drawing.Color.LightSkyBlue
-        colPartner2 = System.Drawing.Color.Khaki
-        colPartner3 = System.Drawing.Color.Plum
-        colPartner4 = System.Drawing.Color.PaleGreen
-        colAufgabeA = System.Drawing.Color.White
-        colAufgabeT = System.Drawing.Color.LightYellow
-        colAufgabeU = System.Drawing.Color.Honeydew
-        colLektion = System.Drawing.Color.AliceBlue
-        colVorgabe = System.Drawing.Color.WhiteSmoke
         colGo = System.Drawing.Color.Green
         colStop = System.Drawing.Color.Red
-        colTutoring = System.Drawing.Color.Orange
-        colErrorText = System.Drawing.Color.Red
-        colSuccessText = System.Drawing.Color.Green
 
         ' Übertragung und Netzlaufwerke A: bis Z: (Laufwerk, UNC-Pfad, subst-Ziel)
         UpDownLoader = New Net.WebClient
