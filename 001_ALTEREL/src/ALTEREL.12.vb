@@ -111,9 +111,9 @@ Partial Public Class ALTEREL
                     ' bei jeder Übermittlung).
                     My.Computer.FileSystem.CopyFile(psLocalFileName, sAddress + psExternalFile, True)
                 Catch ex As System.IO.IOException
-                    ErrorMessage(bValueReturned, "Die Datei konnte nicht im Übertragungsverzeichnis abgelegt werden.", ex.Message)
+                    ErrorMessage(bValueReturned, GetText("Upload_Not_Stored", "Die Datei konnte nicht im Übertragungsverzeichnis abgelegt werden."), ex.Message)
                 Catch ex As System.UnauthorizedAccessException
-                    ErrorMessage(bValueReturned, "Keine Schreibberechtigung im Übertragungsverzeichnis.", ex.Message)
+                    ErrorMessage(bValueReturned, GetText("Upload_No_Write_Permission", "Keine Schreibberechtigung im Übertragungsverzeichnis."), ex.Message)
                 Catch ex As System.Exception
                     ErrorMessage(bValueReturned, csErrorOccurred, ex.Message)
                 End Try
@@ -127,11 +127,11 @@ Partial Public Class ALTEREL
                     ' showUI False, connectionTimeout 10000 ms wie beim Herunterladen.
                     My.Computer.Network.UploadFile(psLocalFileName, sAddress + psExternalFile, sUser, sPassword, False, 10000)
                 Catch ex As System.Net.WebException
-                    ErrorMessage(bValueReturned, "Die Anforderung wurde vom Zielserver abgelehnt.", ex.Message)
+                    ErrorMessage(bValueReturned, GetText("Upload_Rejected", "Die Anforderung wurde vom Zielserver abgelehnt."), ex.Message)
                 Catch ex As System.IO.FileNotFoundException
-                    ErrorMessage(bValueReturned, "Die hochzuladende Datei wurde nicht gefunden.", psLocalFileName)
+                    ErrorMessage(bValueReturned, GetText("Upload_File_Not_Found", "Die hochzuladende Datei wurde nicht gefunden."), psLocalFileName)
                 Catch ex As System.TimeoutException
-                    ErrorMessage(bValueReturned, "Der Server antwortet nicht innerhalb des Timeouts.", ex.Message)
+                    ErrorMessage(bValueReturned, GetText("Server_Timeout", "Der Server antwortet nicht innerhalb des Timeouts."), ex.Message)
                 Catch ex As System.Exception
                     ErrorMessage(bValueReturned, csErrorOccurred, ex.Message)
                 End Try
@@ -146,9 +146,9 @@ Partial Public Class ALTEREL
                     ' Fehler kommen über die Ereignisse von UpDownLoader.
                     UpDownLoader.UploadFileAsync(New Uri(sAddress + psExternalFile), psLocalFileName)
                 Catch ex As System.Net.WebException
-                    ErrorMessage(bValueReturned, "Der aus Adresse und Dateiname gebildete URI ist ungültig.", ex.Message)
+                    ErrorMessage(bValueReturned, GetText("Upload_Invalid_URI", "Der aus Adresse und Dateiname gebildete URI ist ungültig."), ex.Message)
                 Catch ex As System.UriFormatException
-                    ErrorMessage(bValueReturned, "Der aus Adresse und Dateiname gebildete URI ist ungültig.", ex.Message)
+                    ErrorMessage(bValueReturned, GetText("Upload_Invalid_URI", "Der aus Adresse und Dateiname gebildete URI ist ungültig."), ex.Message)
                 Catch ex As System.Exception
                     ErrorMessage(bValueReturned, csErrorOccurred, ex.Message)
                 End Try
@@ -182,7 +182,7 @@ Partial Public Class ALTEREL
                 Catch ex As System.Net.WebException
                     ErrorMessage(bValueReturned, ex.Message, sTarget)
                 Catch ex As System.IO.IOException
-                    ErrorMessage(bValueReturned, "Die hochzuladende Datei konnte nicht gelesen werden.", ex.Message)
+                    ErrorMessage(bValueReturned, GetText("Upload_File_Not_Readable", "Die hochzuladende Datei konnte nicht gelesen werden."), ex.Message)
                 Catch ex As System.Exception
                     ErrorMessage(bValueReturned, csErrorOccurred, ex.Message)
                 End Try
@@ -241,7 +241,7 @@ Partial Public Class ALTEREL
                     End Using
 
                 Catch ex As System.Net.WebException
-                    ErrorMessage(bValueReturned, "Die Anfrage wurde vom Heimserver nicht beantwortet.", ex.Message)
+                    ErrorMessage(bValueReturned, GetText("Request_Not_Answered", "Die Anfrage wurde vom Heimserver nicht beantwortet."), ex.Message)
                     sAnswer = ""
                 Catch ex As System.Exception
                     ErrorMessage(bValueReturned, csErrorOccurred, ex.Message)
@@ -303,7 +303,7 @@ Partial Public Class ALTEREL
                 End If
             End If
         Catch ex As System.Exception
-            ErrorMessage(bValueReturned, "Der alte Stand konnte nicht entfernt werden.", sDeletePath)
+            ErrorMessage(bValueReturned, GetText("Download_Old_Not_Deleted", "Der alte Stand konnte nicht entfernt werden."), sDeletePath)
         End Try
 
         If bValueReturned Then bValueReturned = FileDownload(oScreen.sFileName, sLocalFile, csCommDownloadLink, "", "")
@@ -312,7 +312,7 @@ Partial Public Class ALTEREL
             Try
                 System.IO.Compression.ZipFile.ExtractToDirectory(sLocalFile, psLocalFolder)
             Catch ex As System.Exception
-                ErrorMessage(bValueReturned, "Das Archiv konnte nicht entpackt werden.", ex.Message)
+                ErrorMessage(bValueReturned, GetText("Download_Not_Extracted", "Das Archiv konnte nicht entpackt werden."), ex.Message)
             End Try
         End If
 

@@ -5,7 +5,7 @@ Partial Public Class ALTEREL
 
     ' *****************************************
     '
-    '   Start der Bibliothek: Aufrufer, Vorgaben, allgemeine INI, Listen, Netzlaufwerke, Teilnehmer-INI
+    '   Start der Bibliothek: Aufrufer, Vorgaben, allgemeine INI, Listen, Teilnehmer-INI, Netzlaufwerke
     '
     ' *****************************************
 
@@ -13,7 +13,7 @@ Partial Public Class ALTEREL
     ''' Legt die Bibliothek für einen Aufrufer an, z.B. New ALTEREL(rlcArgs, "bralano"). "/addin" in
     ''' pasArgs kennzeichnet ein Inventor-Addin. Reihenfolge: Aufrufer, Vorgaben aus den Konstanten,
     ''' allgemeine INI suchen (CAD44GIni) und lesen ([Umgebung-PPS], [Pruefungen-PPS], [Arbeitsplatz]),
-    ''' Listen füllen, Netzlaufwerke, Teilnehmer-INI (CAD44UIni), Admin-Modus.
+    ''' Listen füllen, Teilnehmer-INI (CAD44UIni), Netzlaufwerke, Admin-Modus.
     ''' Scheitert der Start, erscheint die Meldung und die Instanz bleibt inaktiv (bBralaNoIsInactive,
     ''' bInitOK = False).
     ''' </summary>
@@ -69,11 +69,11 @@ Partial Public Class ALTEREL
         FillArray("Statistik-Eigenschaften", asCAD44PropertySetItems)
         FillArray("ALTEREL-Dateien", asCAD44Files)
 
-        ' 6. Netzlaufwerke (INI, Registry, net use, subst)
-        FillNetworkMapping()
-
-        ' 7. Teilnehmer-INI
+        ' 6. Teilnehmer-INI
         ReadUserIniFile()
+
+        ' 7. Netzlaufwerke (INI, Registry, net use, subst); erst jetzt ist die Teilnehmer-INI bekannt, deren [Netzwerkpfade] vorgehen
+        FillNetworkMapping()
         If Not bInitOK Then bBralaNoIsInactive = True
 
         ' 8. Admin-Modus

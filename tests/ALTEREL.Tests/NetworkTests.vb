@@ -22,7 +22,7 @@ Public Class NetworkTests
             Assert.Equal("\\kursserver\daten\x.ipt", oAlterel.Translate2UNC("S:\x.ipt"))
             Assert.Equal("\\cad44srv\alterel\home;t:\home", oAlterel.INI_ReadValue("Netzwerkpfade-PPS", "H", "", oSettings.sUserIni))
             oAlterel.INI_WriteValue("Netzwerkpfade", "H", "\\kursserver\heim;", oSettings.sUserIni)
-            oAlterel.FillNetworkMapping()
+            oAlterel = oSettings.Start()                'schon beim Start gilt die Teilnehmer-INI
             Assert.Equal("\\kursserver\heim\Hubwagen44", oAlterel.Translate2UNC("H:\Hubwagen44"))
             Assert.Equal("S:\x.ipt", oAlterel.Translate2UNC("S:\x.ipt"))
             Assert.Equal("\\cad44srv\alterel\home;t:\home", oAlterel.INI_ReadValue("Netzwerkpfade-PPS", "H", "", oSettings.sUserIni))

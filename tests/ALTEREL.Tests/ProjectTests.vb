@@ -24,6 +24,9 @@ Public Class ProjectTests
             oAlterel.GetDesignParameterValues("Hubwagen44")
             Assert.Equal({"Hubhoehe", "100"}, {oAlterel.sDesignParameter, oAlterel.sDesignParameterStartupValue})
             Assert.Equal({"100", "150", "200"}, oAlterel.asDesignParameterOtherValues)
+            oAlterel.GetDesignParameterValues("Hubwagen45")
+            Assert.Equal({"Hubhoehe", "150"}, {oAlterel.sDesignParameter, oAlterel.sDesignParameterStartupValue})
+            oAlterel.asProjects(1, 10) = "Hubhoehe"         'unvollständig: ohne Startwert und Werte
             Using oDialogs As New DialogAnswers()
                 oAlterel.GetDesignParameterValues("Hubwagen45")
                 Assert.Equal({"Configuration error in project Hubwagen45"}, oDialogs.asShown)

@@ -8,7 +8,7 @@ Public Class StartTests
     Inherits SettingsEnvironment
 
     Public Sub New()
-        MyBase.New(False, "alterel-start-")
+        MyBase.New(True, "alterel-start-")
     End Sub
 
     <Fact>

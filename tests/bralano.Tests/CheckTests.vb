@@ -24,6 +24,16 @@ Public Class CheckTests
 
     Private Const csSuggest As String = "Es folgen Vorschläge für ein Matching"
 
+    ''' <summary>
+    ''' The fixture's save has already run the batch checks, which record the correct model as OK;
+    ''' the record is then cleared, so each test sees what its button records.
+    ''' </summary>
+    Protected Overrides Sub Start()
+        MyBase.Start()
+        Assert.Equal("OK;OK;OK;", Record())
+        oCad44.INI_DeleteValue("Ueberpruefungen", "Hubwagen44:Platten.iam", oCad44.sUserIniFile)
+    End Sub
+
     <Fact>
     Public Sub CheckComponentsReportsOKOrTheMissingAndAdditionalComponentWithTheSuggestion()
         Start()

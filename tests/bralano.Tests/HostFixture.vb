@@ -18,7 +18,7 @@ Public Class HostFixture
     Public oAddIn As ApplicationAddInServer
 
     Public Sub New()
-        MyBase.New(False, "bralano-host-")
+        MyBase.New(True, "bralano-host-")
         Directory.CreateDirectory(sWorkspace)
         With oApp.DesignProjectManager.ActiveDesignProject
             .Name = "Hubwagen44"

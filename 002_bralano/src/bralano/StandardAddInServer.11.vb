@@ -188,13 +188,10 @@ Partial Public Class StandardAddInServer
 #Region "Item checks"
 
     ''' <summary>
-    ''' Hält das Ergebnis ("OK"/"NotOK") einer Prüfart für die Datei im Projekt fest. Nur vom
-    ''' Benutzer gestartete Prüfungen werden eingetragen; die Prüfung beim Speichern meldet ihr
-    ''' Ergebnis über die Eigenschaft Geometriefehler.
+    ''' Hält das Ergebnis ("OK"/"NotOK") einer Prüfart für die Datei im Projekt fest, ob der
+    ''' Benutzer die Prüfung gestartet hat oder das Speichern.
     ''' </summary>
     Sub WriteItemCheck(pbUserCheck As Boolean, psFile As String, psProject As String, psKind As String, psStatus As String, psRemark As String)
-        If Not pbUserCheck Then Exit Sub
-
         Dim iKindIndex As Integer
         Select Case psKind
             Case ALTEREL.ALTEREL.csCAD44Component
@@ -221,7 +218,6 @@ Partial Public Class StandardAddInServer
     ''' alle drei Prüfarten als bestanden.
     ''' </summary>
     Sub WriteItemCheckWithOutTest(pbUserCheck As Boolean, psFile As String, psProject As String)
-        If Not pbUserCheck Then Exit Sub
         cad44instance.INI_WriteValue(csItemCheckIniSection, psProject & ALTEREL.ALTEREL.csIniIDSeperator & psFile, ALTEREL.ALTEREL.csAllOKCheckString, cad44instance.sUserIniFile)
     End Sub
 
