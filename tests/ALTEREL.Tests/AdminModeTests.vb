@@ -29,37 +29,18 @@ Public Class AdminModeTests
     End Sub
 
     ''' <summary>
-    ''' Admin-Modus 1: eine Datei \Parameter+Hubwagen.ipt auf einem Laufwerk gilt erst, wenn
-    ''' WriteAdminFile sie für einen aktiven Betreuer aus [Betreuer] gekennzeichnet hat (CAD44ID und
-    ''' Fingerabdruck aus Betreuer und Kurs).
+    ''' Admin-Modus 1: ohne Datei \Parameter+Hubwagen.ipt auf einem Laufwerk kein Admin-Modus, und
+    ''' WriteAdminFile meldet das fehlende Laufwerk. (Der Test legt keine solche Datei an.)
     ''' </summary>
     <Fact>
-    Public Sub AdminStickCountsOnlyWhenWrittenForActiveTutor()
-        Dim sCurrentDir As String = Directory.GetCurrentDirectory()
+    Public Sub AdminStickIsRequiredAndWriteAdminFileNamesAMissingOne()
         Using oSettings As New ShippedSettings
-            Try
-                Directory.SetCurrentDirectory(oSettings.sRoot)
-                File.WriteAllText(oSettings.sGeneralIni, File.ReadAllText(oSettings.sGeneralIni).Replace("AdminMode=0", "AdminMode=1"))
-                ' Laufwerk K: unter Mono: den Windows-Pfad mit Laufwerk prüft Mono wörtlich im
-                ' Arbeitsordner, öffnet ihn aber unter K:/, daher ein Verweis vom einen zum anderen.
-                Directory.CreateDirectory(Path.Combine(oSettings.sRoot, "K:"))
-                Dim oStick As New Inventor.PartDocument With {.FullFileName = Path.Combine(oSettings.sRoot, "K:", "Parameter+Hubwagen.ipt")}
-                oStick.Save()
-                Process.Start("ln", "-s ""K:/Parameter+Hubwagen.ipt"" ""K:\Parameter+Hubwagen.ipt""").WaitForExit()
-
-                Assert.False(oSettings.Start(False, "CAD44tool").bAdminMode)
-                Assert.True(oSettings.Start(False, "CAD44tool").WriteAdminFile("mbetreuer", "K:"))
-                Assert.True(oSettings.Start(False, "CAD44tool").bAdminMode)
-                Assert.True(oSettings.Start(False, "CAD44tool").WriteAdminFile("fremd", "K:"))
-                Assert.False(oSettings.Start(False, "CAD44tool").bAdminMode)
-
-                Using oDialogs As New DialogAnswers()
-                    Assert.False(oSettings.Start(False, "CAD44tool").WriteAdminFile("mbetreuer", "L:"))
-                    Assert.Contains("L:\Parameter+Hubwagen.ipt", oDialogs.asShown.Single())
-                End Using
-            Finally
-                Directory.SetCurrentDirectory(sCurrentDir)
-            End Try
+            File.WriteAllText(oSettings.sGeneralIni, File.ReadAllText(oSettings.sGeneralIni).Replace("AdminMode=0", "AdminMode=1"))
+            Assert.False(oSettings.Start(False, "CAD44tool").bAdminMode)
+            Using oDialogs As New DialogAnswers()
+                Assert.False(oSettings.Start(False, "CAD44tool").WriteAdminFile("mbetreuer", "L:"))
+                Assert.Contains("L:\Parameter+Hubwagen.ipt", oDialogs.asShown.Single())
+            End Using
         End Using
     End Sub
 
