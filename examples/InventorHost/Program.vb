@@ -11,6 +11,7 @@ Module Program
     ''' </summary>
     Function Main(asArgs As String()) As Integer
         Dim sButton As String = If(asArgs.Length > 0, asArgs(0), "UIRibbonCAD44HELP")
+        Dim bFaulty As Boolean = asArgs.Length > 1 AndAlso asArgs(1) = "fehlerhaft"   'zweites Argument: Modell mit Fehlern
         Dim oApp As New InventorApplication With {.UserName = "Anna"}   'Vorname in Testat.ini
 
         ' Projekt Hubwagen44 aus ALTEREL.ini ([Projekte], Typ T: im Heimordner unter %CAD44ROOT%,
@@ -32,6 +33,13 @@ Module Program
         Dim oAddIn As ApplicationAddInServer = CreateObject("bralano.StandardAddInServer")
         oAddIn.Activate(New ApplicationAddInSite(oApp), True)
         BuildAssembly(oApp, sWorkspace)
+        If bFaulty Then
+            ' Fehler wie bei einem Teilnehmer: ein umbenanntes Vorkommen, eine Beziehung an der falschen Ebene, ein zusätzliches BKS
+            Dim oDefinition As ComponentDefinition = oApp.ActiveDocument.ComponentDefinition
+            oDefinition.Occurrences(2).Name = "Platte:3"
+            oDefinition.Constraints(1).EntityTwo.Name = "YZ Plane"
+            oDefinition.UserCoordinateSystems.Add(New UserCoordinateSystem With {.Name = "BKS1"})
+        End If
 
         Console.WriteLine("Button " & sButton)
         oApp.CommandManager.ControlDefinitions(sButton).Execute()     'auf der aktiven Baugruppe Platten.iam

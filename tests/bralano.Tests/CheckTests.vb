@@ -42,7 +42,7 @@ Public Class CheckTests
 
         oAssembly.ComponentDefinition.Occurrences(2).Name = "Platte:3"
         Dim asShown As List(Of String) = Click("UIRibbonCAD44CCO", "", csSuggest)
-        Assert.Matches("(?s)Missing_Component.*Platte:2 \(part\).*Additional_Component.*Platte:3 \(part\)", asShown(1))
+        Assert.Matches("(?s)Fehlende Komponenten.*Platte:2 \(part\).*Zusaetzliche Komponenten.*Platte:3 \(part\)", asShown(1))
         Assert.Equal("Hinweise zur Fehlerbehebung bei Komponenten" & vbLf & "Alternative 1: Platte:2", asShown(2))
         Assert.Equal("NotOK;;;", Record())
     End Sub
@@ -56,7 +56,7 @@ Public Class CheckTests
         Expect("Konstruktionselemente:Platten.iam", "bks1;;;;;;;")
         oAssembly.ComponentDefinition.UserCoordinateSystems.Add(New UserCoordinateSystem With {.Name = "BKS2"})
         Dim asShown As List(Of String) = Click("UIRibbonCAD44CConstElem", csSuggest)
-        Assert.Matches("(?s)Missing_ConstElem.*BKS1.*Additional_ConstElem.*BKS2", asShown(0))
+        Assert.Matches("(?s)Fehlende Konstruktionselemente.*BKS1.*Zusaetzliche Konstruktionselemente.*BKS2", asShown(0))
         Assert.StartsWith("Hinweise zur Fehlerbehebung bei Konstruktionselementen" & vbLf & "Alternative 1: BKS1", asShown(1))
         Assert.Equal(";NotOK;;", Record())
     End Sub
@@ -69,7 +69,7 @@ Public Class CheckTests
 
         oAssembly.ComponentDefinition.Constraints(1).EntityTwo.Name = "YZ Plane"
         Dim asShown As List(Of String) = Click("UIRibbonCAD44CC", csSuggest)
-        Assert.Matches("(?s)Missing_Constraint.*Platte:2>XY-Ebene.*Additional_Constraint.*Platte:2>YZ-Ebene", asShown(0))
+        Assert.Matches("(?s)Fehlende Beziehungen.*Platte:2>XY-Ebene.*Zusaetzliche Beziehungen.*Platte:2>YZ-Ebene", asShown(0))
         Assert.Equal("Hinweise zur Fehlerbehebung bei Beziehungen" & vbLf & "Alternative 1: Platte:2>XY-Ebene", asShown(1))
         Assert.Equal(";;NotOK;", Record())
     End Sub
@@ -195,7 +195,7 @@ Public Class CheckTests
         Start()
         oAssembly.FullFileName = oHost.sWorkspace & "Platten_zb.c.iam"
         Expect("Komponenten:Platten_zb.c.iam", "platte#1;part;Grounded@(0|0|0);;;", "platte#2;part;;;;", "platte#3;part;;;;")
-        Assert.Matches("(?s)Missing_Component.*Platte:3", Click("UIRibbonCAD44CCO").Last())
+        Assert.Matches("(?s)Fehlende Komponenten.*Platte:3", Click("UIRibbonCAD44CCO").Last())
 
         Expect("Komponenten:Plattena_zb.c.iam", "platte#1;part;Grounded@(0|0|0);;;", "platte#2;part;;;;")
         Assert.Matches("(?s)früheren Version a .*Diese Version ist erreicht, die letzte Version ist c.*Komponente-Test erfolgreich", Click("UIRibbonCAD44CCO").Last())
