@@ -7,7 +7,7 @@ dotnet build ALTEREL-bralano.slnx -nologo -v q 2>&1 | grep -E "error|Build succe
 rm -rf TestResults; passed=0; failed=0; rc=0
 for proj in tests/*/*.vbproj; do
   name=$(basename "$proj" .vbproj)
-  xvfb-run -a dotnet test "$proj" --no-build --logger "trx;LogFileName=$name.trx" --results-directory TestResults 2>&1 | grep -vE "^\s*$" | tail -5 || true
+  timeout 1500 xvfb-run -a dotnet test "$proj" --no-build --logger "trx;LogFileName=$name.trx" --results-directory TestResults 2>&1 | grep -vE "^\s*$" | tail -5 || true
   trx="TestResults/$name.trx"
   if [ -f "$trx" ]; then
     p=$(grep -o 'passed="[0-9]*"' "$trx" | head -1 | grep -o '[0-9]*'); f=$(grep -o 'failed="[0-9]*"' "$trx" | head -1 | grep -o '[0-9]*')
