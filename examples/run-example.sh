@@ -10,17 +10,5 @@ here="$(cd "$(dirname "$0")" && pwd)"
 root="$(dirname "$here")"
 
 export CAD44ROOT="${CAD44ROOT:-${TMPDIR:-/tmp}/alterel-example}"
-# The start notes the drives it found in the participant's file: it works on copies in CAD44ROOT.
-mkdir -p "$CAD44ROOT"; cp "$root/001_ALTEREL/settings/ALTEREL.ini" "$root/001_ALTEREL/settings/Testat.ini" "$CAD44ROOT/"
-export CAD44GIni="$CAD44ROOT/ALTEREL.ini"
-export CAD44UIni="$CAD44ROOT/Testat.ini"
-export DRIVE_MAPPINGS="${DRIVE_MAPPINGS:-$here/ALTERELExample/Laufwerke.txt}"
-export PATH="$root/stubs/netuse:$root/stubs/subst:$PATH"
-export MONO_IOMAP=all
-
-if ! log="$(dotnet build "$here/ALTERELExample/ALTERELExample.vbproj" -nologo -v q 2>&1)"; then
-  echo "$log" | grep -E "error" >&2; exit 1
-fi
-mkdir -p "$CAD44ROOT"
-cd "$CAD44ROOT"
+. "$here/settings-env.sh" "$here/ALTERELExample/ALTERELExample.vbproj"
 HOME="$CAD44ROOT" exec mono "$here/ALTERELExample/bin/Debug/ALTERELExample.exe" "$@"

@@ -13,20 +13,8 @@ here="$(cd "$(dirname "$0")" && pwd)"
 root="$(dirname "$here")"
 
 export CAD44ROOT="${CAD44ROOT:-${TMPDIR:-/tmp}/alterel-host}"
-# The add-in writes into both files (check records, a tutor's reference data): it works on copies in CAD44ROOT.
-mkdir -p "$CAD44ROOT"; cp "$root/001_ALTEREL/settings/ALTEREL.ini" "$root/001_ALTEREL/settings/Testat.ini" "$CAD44ROOT/"
-export CAD44GIni="$CAD44ROOT/ALTEREL.ini"
-export CAD44UIni="$CAD44ROOT/Testat.ini"
-export DRIVE_MAPPINGS="${DRIVE_MAPPINGS:-$here/ALTERELExample/Laufwerke.txt}"
-export PATH="$root/stubs/netuse:$root/stubs/subst:$PATH"
-export MONO_IOMAP=all
 export HOST_ANSWER_DELAY="${HOST_ANSWER_DELAY:-2}" HOST_SCREENSHOT="${HOST_SCREENSHOT:-}"
-
-if ! log="$(dotnet build "$here/InventorHost/InventorHost.vbproj" -nologo -v q 2>&1)"; then
-  echo "$log" | grep -E "error" >&2; exit 1
-fi
-mkdir -p "$CAD44ROOT"
-cd "$CAD44ROOT"
+. "$here/settings-env.sh" "$here/InventorHost/InventorHost.vbproj"
 export HOME="$CAD44ROOT" HOST_EXE="$here/InventorHost/bin/Debug/InventorHost.exe"
 exec xvfb-run -a bash -c '
   mono "$HOST_EXE" "$@" & host=$!
