@@ -192,6 +192,10 @@ Partial Public Class ALTEREL
         ' string.
         If sTrainerIniFile Is Nothing Then sTrainerIniFile = ""
         bWriteToGroupFile = iReportTransferMode = 2
+        ' Placeholders are expanded before the existence checks and before the reporting file is
+        ' chosen.
+        sGroupIniFile = ReplaceUserPlaceholders(sGroupIniFile)
+        sPartnerIniFile = ReplaceUserPlaceholders(sPartnerIniFile)
         ' The trainer ini replaces the group file only when the group file is missing. Missing
         ' both is fatal only when the group file is essential or reports are written to it.
         If Not My.Computer.FileSystem.FileExists(sGroupIniFile) Then
@@ -223,9 +227,6 @@ Partial Public Class ALTEREL
         Else
             sReportingFile = sAdminDataPath & "Report-" & ShortCourseID("", "", "", "") & "-" & sKurs & csINIExtension
         End If
-        ' Placeholders are expanded only after the existence checks and after the reporting file
-        ' has been chosen.
-        sGroupIniFile = ReplaceUserPlaceholders(sGroupIniFile)
         ' This write also tests that the group file can be written. If it fails, the add-in is
         ' deactivated and bInitOK stays unset.
         If Not GROUPINI_WriteValue("Partner" & sPartner & "-CourseID", CourseID("", "", "", "", ""), CourseGroupID("", "", "", "")) Then
@@ -234,7 +235,6 @@ Partial Public Class ALTEREL
             WriteErrorLogEntry(sGroupIniFile & " Not writable", "sGroupIniFile", "Start")
             Exit Sub
         End If
-        sPartnerIniFile = ReplaceUserPlaceholders(sPartnerIniFile)
         If Not PARTNERINI_WriteValue("Partner-CourseID", CourseID("", "", "", "", ""), "Partner") Then
             MsgBox("Can not write to " & sPartnerIniFile)
             bBralaNoIsInactive = True

@@ -542,7 +542,8 @@ Partial Public Class ALTEREL
         End If
 
         ' With "?" requested, the candidates are tried in the order "?", "!", "+", "_", and the
-        ' first one found wins. A candidate at position 0 does not count.
+        ' first one found wins. A candidate at position 0 does not count. Without one, the
+        ' character before the first dot is the derivate character.
         If areEqual(psStringMiddle, "?") Then
             If lsFile.IndexOf("?") > 0 Then
                 lsFile = GetDerivateChar(lsFile, "?", psReplaceMiddle)
@@ -552,10 +553,14 @@ Partial Public Class ALTEREL
                 lsFile = GetDerivateChar(lsFile, "+", psReplaceMiddle)
             ElseIf lsFile.IndexOf("_") > 0 Then
                 lsFile = GetDerivateChar(lsFile, "_", psReplaceMiddle)
+            Else
+                lsFile = Strings.Right(lsFile.Split(".")(0), 1)
             End If
         Else
             If lsFile.IndexOf(psStringMiddle) > 0 Then
                 lsFile = GetDerivateChar(lsFile, psStringMiddle, psReplaceMiddle)
+            Else
+                lsFile = Strings.Right(lsFile.Split(".")(0), 1)
             End If
         End If
         Return lsFile

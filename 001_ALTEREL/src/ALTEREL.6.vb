@@ -774,7 +774,7 @@ Partial Public Class ALTEREL
             bReturnValue = True
         ElseIf psTestString1.IndexOf(":") > -1 Then
             ' ":" separates alternatives. The part before the first ":" and the rest are tried
-            ' recursively. Example: "5:10±0.5" accepts 5, or anything within 0.5 of 10.
+            ' recursively. Example: "5:10±0,5" accepts 5, or anything within 0,5 of 10.
             bReturnValue = doMatch(Left(psTestString1, psTestString1.IndexOf(":")), psTestString2) Or _
                             doMatch(Mid(psTestString1, psTestString1.IndexOf(":") + 2), psTestString2)
         Else
@@ -793,9 +793,9 @@ Partial Public Class ALTEREL
                     Return False
                 End If
                 Try
-                    dValue1 = Convert.ToDouble(sStringValues(0))
-                    dValue2 = Convert.ToDouble(psTestString2)
-                    dTolerance = CDbl(sStringValues(1))
+                    dValue1 = Convert.ToDouble(sStringValues(0), CAD44culture)
+                    dValue2 = Convert.ToDouble(psTestString2, CAD44culture)
+                    dTolerance = Convert.ToDouble(sStringValues(1), CAD44culture)
                 Catch
                     CAD44MessageBox("Error in INI-file when converted. Values: " + psTestString1 + ", " + psTestString2, 0, 0, "center", "center", 0, 0, "center", 0, "", "", "", -1, "")
                     Return False
@@ -804,8 +804,8 @@ Partial Public Class ALTEREL
                 ' Non-numeric strings that were not identical end up here, so any such mismatch
                 ' shows a message box and returns False.
                 Try
-                    dValue1 = Convert.ToDouble(psTestString1)
-                    dValue2 = Convert.ToDouble(psTestString2)
+                    dValue1 = Convert.ToDouble(psTestString1, CAD44culture)
+                    dValue2 = Convert.ToDouble(psTestString2, CAD44culture)
                     dTolerance = dTolerableVariation
                 Catch
                     CAD44MessageBox("Error in INI-file when converted. Values: " + psTestString1 + ", " + psTestString2, 0, 0, "center", "center", 0, 0, "center", 0, "", "", "", -1, "")
@@ -813,7 +813,7 @@ Partial Public Class ALTEREL
                 End Try
             End If
             ' Strict less-than: a difference equal to the tolerance does not match. Example:
-            ' "10±0.5" matches 9.6 and 10.4 but not 10.5.
+            ' "10±0,5" matches 9,6 and 10,4 but not 10,5.
             bReturnValue = Math.Abs(dValue1 - dValue2) < dTolerance
         End If
 
@@ -859,7 +859,7 @@ Partial Public Class ALTEREL
                 Return False
             Else
                 ' Each coordinate goes through doMatch, so tolerances and ":" alternatives work
-                ' per coordinate, e.g. "(0|10±0.5|0)".
+                ' per coordinate, e.g. "(0|10±0,5|0)".
                 bReturnValue = doMatch(sTestPoint1(0), sTestPoint2(0)) And _
                                doMatch(sTestPoint1(1), sTestPoint2(1)) And _
                                doMatch(sTestPoint1(2), sTestPoint2(2))

@@ -81,7 +81,7 @@ Partial Public Class ALTEREL
    oInputBox.sButtonTextYes = GetText("Yes", oInputBox.sButtonTextYes, "", "", "")
    oInputBox.sButtonTextNo = GetText("No", oInputBox.sButtonTextNo, "", "", "")
    oInputBox.TopMost = True                                                        'Nachricht immer vor allen Fenstern
-   If isEmpty(psTitle) Then oInputBox.sTitle = sCAD44Program
+   oInputBox.sTitle = If(isEmpty(psTitle), sCAD44Program, psTitle)
    Dim bExit As Boolean
    bExit = False
 

@@ -25,13 +25,12 @@ Partial Public Class ALTEREL
         Select Case piMailType
             Case 0
 
-                ' CrLf is replaced before bare Lf; the other order would leave a stray CR in front
-                ' of every %0A.
-                psBody = psBody.Replace(ControlChars.CrLf, csMailLineFeed)
-                psBody = psBody.Replace(ControlChars.Lf, csMailLineFeed)
-                ' The whole string is handed to the shell as a mailto URI, which is why line
-                ' breaks must already be %0A.
-                Dim psCommand As String = "mailto:" + sTutoringEMailAdr + "?subject=" + psSubject + "&body=" + psBody
+                ' CrLf becomes Lf first, so that no stray CR is left in front of a %0A
+                ' (csMailLineFeed).
+                psBody = psBody.Replace(ControlChars.CrLf, ControlChars.Lf)
+                ' The whole string is handed to the shell as a mailto URI, which is why subject and
+                ' body are percent-encoded: "&", "?" or "#" in them stay text, line breaks become %0A.
+                Dim psCommand As String = "mailto:" + sTutoringEMailAdr + "?subject=" + Uri.EscapeDataString(psSubject) + "&body=" + Uri.EscapeDataString(psBody)
 
                 Try
                     ' Mono reicht unter Linux keine URL an xdg-open weiter (Process.Start meldet "Datei nicht gefunden"), darum dort direkt.

@@ -202,9 +202,11 @@ Public Class CAD44MsgBox
             Case "right"
                 iX = ciMargin + iTextWidth - iButtonsWidth
             Case "block"
+                ' The free width is shared out (the rest to the last button), so the row ends at the right margin
                 iX = ciMargin
+                Dim iFreeWidth As Integer = Math.Max(0, iTextWidth - iButtonsWidth)
                 For i = 0 To iCount - 1
-                    aoButtons(i).Width = Math.Max(aoButtons(i).Width, (iTextWidth - (iCount - 1) * ciGap) \ iCount)
+                    aoButtons(i).Width += iFreeWidth \ iCount + If(i = iCount - 1, iFreeWidth Mod iCount, 0)
                 Next
             Case Else
                 iX = ciMargin + (iTextWidth - iButtonsWidth) \ 2

@@ -132,13 +132,13 @@ Public Class CommTests
     Public Sub SendMailToTheMailClientHandsOverTheMailtoLink()
         Dim oALTEREL As Global.ALTEREL.ALTEREL = StartALTEREL()
 
-        Assert.True(Answered(Function() oALTEREL.SendMail("Organisatorische Frage", "Zeile 1" & vbCrLf & "Zeile 2 & mehr", 0)))
+        Assert.True(Answered(Function() oALTEREL.SendMail("Rahmen & Gabel", "Zeile 1" & vbCrLf & "Frage: Rahmen & Gabel?", 0)))
 
         WaitUntil(Function() Directory.Exists(sOutbox) AndAlso Directory.GetFiles(sOutbox, "*.eml").Any())
         Dim sMail As String = File.ReadAllText(Directory.GetFiles(sOutbox, "*.eml").Single())
         Assert.Contains("To: tutoring@support.example" & vbCrLf, sMail)
-        Assert.Contains("Subject: Organisatorische Frage" & vbCrLf, sMail)
-        Assert.Contains(vbCrLf & vbCrLf & "Zeile 1" & vbCrLf & "Zeile 2 ", sMail)
+        Assert.Contains("Subject: Rahmen & Gabel" & vbCrLf, sMail)
+        Assert.Contains(vbCrLf & vbCrLf & "Zeile 1" & vbCrLf & "Frage: Rahmen & Gabel?" & vbCrLf, sMail)
         Assert.Empty(asMessages)
     End Sub
 

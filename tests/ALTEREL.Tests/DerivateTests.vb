@@ -17,6 +17,7 @@ Public Class DerivateTests
 
             Assert.Equal("a", oAlterel.DetermineDerivateChar("C:\Kurs_1\rahmen\4711a_zb.ipt", "_"))
             Assert.Equal("b", oAlterel.DetermineDerivateChar("C:\Kurs_1\rahmen\4711b!zb.ipt", "?"))
+            Assert.Equal("b", oAlterel.DetermineDerivateChar("hubwagen44\hubwagenb.iam", "?"))
 
             Assert.Equal("C:\Kurs_1\rahmen\4711_zb.ipt", oAlterel.DeDerivateFile("C:\Kurs_1\rahmen\4711a_zb.ipt", "_"))
             Assert.Equal("C:\Kurs_1\rahmen\4711!zb.ipt", oAlterel.DeDerivateFile("C:\Kurs_1\rahmen\4711b!zb.ipt", "?"))

@@ -72,6 +72,15 @@ Public Class IdentifierTests
             Assert.True(oAlterel.doPointsMatch("(0|10±2|0)$(5|5|5)", "(0|11|0)"))
             Assert.True(oAlterel.doPointsMatch("(0|10±2|0)$(5|5|5)", "(5|5|5)"))
             Assert.False(oAlterel.doPointsMatch("(0|10±2|0)$(5|5|5)", "(5|5|6)"))
+            ' Zahlen mit Dezimalkomma, wie sie geschrieben werden, auch unter einer Kultur mit Punkt
+            Dim oCulture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+            Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-US")
+            Try
+                Assert.True(oAlterel.doMatch("10±0,5", "10,2"))
+                Assert.True(oAlterel.doPointsMatch("(1,5|0|0)", "(1,50|0|0)"))
+            Finally
+                Threading.Thread.CurrentThread.CurrentCulture = oCulture
+            End Try
         End Using
     End Sub
 

@@ -56,6 +56,18 @@ Public Class ReportingTests
             Assert.True(oAlterel.REPORTING_DeleteSection())
             Assert.Empty(oAlterel.REPORTING_ReadSectionKeys())
             Assert.True(oAlterel.isValidReportingFile(sReport, sCourseID))
+
+            ' ReportTransferMode=2: Berichte in die Gruppen-INI; ein Start braucht Gruppen- und
+            ' Partner-INI (Partner%Partner%.ini), beide gibt es seit dem ersten Start
+            File.WriteAllText(oSettings.sGeneralIni, File.ReadAllText(oSettings.sGeneralIni).Replace("ReportTransferMode=0", "ReportTransferMode=2"))
+            Using oDialogs As New DialogAnswers()
+                oAlterel = oSettings.Start()
+                Assert.True(oAlterel.bInitOK)
+                Assert.Equal(Path.Combine(oSettings.sRoot, "gruppe", "Service44", "Testat.ini"), oAlterel.sReportingFile.Replace("\", "/"))
+                File.Delete(Path.Combine(oSettings.sRoot, "gruppe", "Service44", "Partner1.ini"))
+                Assert.False(oSettings.Start().bInitOK)
+                Assert.Contains("Partner1.ini", oDialogs.asShown.Single())
+            End Using
         End Using
     End Sub
 

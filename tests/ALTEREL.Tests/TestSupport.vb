@@ -83,12 +83,15 @@ End Class
 ''' and each form with tab pages (a check's suggestion dialog) gets the next answer, the text of the
 ''' button to click, optionally "input=>button" to type into its input field first; "" or no answers
 ''' left: its accept button. Any other form is closed. asShown keeps a message box's text, a tabbed
-''' form's title and per tab "tab: expected values", another form's title.
+''' form's title and per tab "tab: expected values", another form's title; asTitles a message box's
+''' title, asButtonsOutside the buttons of a message box that do not lie inside it.
 ''' </summary>
 Public Class DialogAnswers
     Implements IDisposable
 
     Public ReadOnly asShown As New List(Of String)
+    Public ReadOnly asTitles As New List(Of String)
+    Public ReadOnly asButtonsOutside As New List(Of String)
     Private ReadOnly qAnswers As Queue(Of String)
     Private ReadOnly oHandled As New HashSet(Of Form)
     Private ReadOnly oTimer As New Timer With {.Interval = 100}
@@ -112,6 +115,8 @@ Public Class DialogAnswers
                     String.Join("|", AllControls(t).Where(Function(c) c.Name.StartsWith("Expected") And c.Name <> "ExpectedLabel" And c.Text <> "").Select(Function(c) c.Text)))))
             ElseIf TypeOf oForm Is Global.ALTEREL.CAD44MsgBox Then
                 asShown.Add(String.Join("", oForm.Controls.Find("MessageLabel", True).Concat(oForm.Controls.Find("MessageLinkLabel", True)).Where(Function(c) c.Visible).Select(Function(c) c.Text)))
+                asTitles.Add(oForm.Text)
+                asButtonsOutside.AddRange(AllControls(oForm).OfType(Of Button)().Where(Function(b) b.Visible And (b.Left < 0 Or b.Right > oForm.ClientSize.Width)).Select(Function(b) b.Text))
             Else
                 asShown.Add(oForm.Text)
                 oForm.Close()

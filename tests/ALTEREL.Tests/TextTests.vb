@@ -20,7 +20,7 @@ Public Class TextTests
             Assert.Equal("Zeile 2", oAlterel.AppendText("*", "Fehlt", "Zeile 2"))
 
             Dim sInput As String = ""
-            Using oDialogs As New DialogAnswers("Nein", "Drei", "Anna=>OK", "=>OK", "Abbrechen", "OK", "OK", "OK")
+            Using oDialogs As New DialogAnswers("Nein", "Drei", "Anna=>OK", "=>OK", "Abbrechen", "OK", "OK", "OK", "OK")
                 Assert.Equal(2, oAlterel.CAD44MessageBox("Weiter?", 4))
                 Assert.Equal(3, oAlterel.CAD44MessageBox("Welche?", 0, 0, "top", "left", 10, 10, "block", 3, "Eins", "Zwei", "Drei", 1, "Bitte warten"))
                 Assert.Equal(1, oAlterel.CAD44InputBox(sInput, "Name?", False))
@@ -34,6 +34,8 @@ Public Class TextTests
                 Assert.Contains("(Test)", oDialogs.asShown(6))
                 Assert.Contains("Fehlertext: %LineFeed%Fehler bei%LineFeed% Zeile 3", File.ReadAllText(oAlterel.sCAD44ErrorLogfile))
                 Assert.StartsWith("Initialisation Error", oDialogs.asShown(7))
+                oAlterel.CAD44InputBox(sInput, "Kurzname?", "", "Mein Titel", True)
+                Assert.Equal("Mein Titel", oDialogs.asTitles.Last())
             End Using
         End Using
     End Sub

@@ -227,7 +227,7 @@ Public Class CommandTests
         Assert.True(CBool(oServer.isFileToConvert(oHost.sWorkspace & "Teil20.ipt")))
         Assert.False(CBool(oServer.isFileToConvert(oHost.sWorkspace & "oldversions\Welle.0001.ipt")))
         Assert.False(CBool(oServer.isFileToConvert(oHost.sWorkspace & "OldVersions\Welle.0001.ipt")))
-        Assert.False(CBool(oServer.isFileToConvert(oHost.sWorkspace & "Welle_2022.ipt")))
+        Assert.False(CBool(oServer.isFileToConvert(oHost.sWorkspace & "Rolle_2024.ipt")))
         Assert.False(CBool(oServer.isFileToConvert(oHost.sWorkspace & "2023\Welle.ipt")))
     End Sub
 

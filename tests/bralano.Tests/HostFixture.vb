@@ -140,10 +140,11 @@ Public MustInherit Class AssemblyTests
         oAssembly = oHost.BuildAssembly()
     End Sub
 
-    ''' <summary>Runs the button and answers its dialogs (DialogAnswers); returns the texts they showed.</summary>
+    ''' <summary>Runs the button and answers its dialogs (DialogAnswers); returns the texts they showed, whose buttons all lie inside.</summary>
     Protected Function Click(psButton As String, ParamArray pasAnswers() As String) As List(Of String)
         Using oDialogs As New DialogAnswers(pasAnswers)
             oHost.oApp.CommandManager.ControlDefinitions(psButton).Execute()
+            Assert.Empty(oDialogs.asButtonsOutside)
             Return oDialogs.asShown
         End Using
     End Function

@@ -30,7 +30,7 @@ Namespace bralano
 		if psfile.IndexOf("oldversions") > -1 then Exit Function
 		' Release names are searched only when the path contains "20".
 		if psfile.IndexOf("20") > -1 then
-			For i as Integer = 0 to cad44instance.asInventorReleases.GetUpperBound(0)-1
+			For i as Integer = 0 to cad44instance.asInventorReleases.GetUpperBound(0)
 				if psFile.IndexOf(cad44instance.asInventorReleases(i)) > -1	then
 					Exit Function
 				end if
@@ -163,7 +163,7 @@ Namespace bralano
 						cad44instance.sDesignParameter) Then 
 					If Array.IndexOf( _
 							cad44instance.asDesignParameterOtherValues, _
-							ocParameters.Item(iParameter).Value) Then 
+							CStr(ocParameters.Item(iParameter).Value)) > -1 Then 
 						Return ocParameters.Item(iParameter).Value
 					end if
 					Return ""
