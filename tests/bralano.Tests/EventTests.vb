@@ -53,8 +53,8 @@ Public Class EventTests
                 .MassProperties.Mass = 2.5
                 .MassProperties.Volume = 0.32
                 .MassProperties.CenterOfMass = New Point With {.X = 1, .Y = 2, .Z = 0}
-                .Parameters.Add(New Parameter With {.Name = "Breite", .ParameterType = ParameterTypeEnum.kUserParameter, .Units = "mm", .Expression = "40 mm", .Value = 4.0})
                 .Parameters.Add(New Parameter With {.Name = "Hubhoehe", .ParameterType = ParameterTypeEnum.kUserParameter, .Value = 175.0})   'not among 100|150|200
+                .Parameters.Add(New Parameter With {.Name = "Breite", .ParameterType = ParameterTypeEnum.kUserParameter, .Units = "mm", .Expression = "40 mm", .Value = 4.0})
                 .Features.Add(New PartFeature With {.Name = "Extrusion1"})
                 .Sketches.Add(New PlanarSketch With {.Name = "Skizze1", .ConstraintStatus = ConstraintStatusEnum.kUnderConstrainedConstraintStatus})
             End With
@@ -63,7 +63,7 @@ Public Class EventTests
             oPart.Save()
             Assert.Equal(iShown, oDialogs.asShown.Count)   'the checks on save run without dialogs
             Assert.Equal("", Prop(oPart, "Designparameter"))
-            oPart.ComponentDefinition.Parameters(2).Value = 150.0
+            oPart.ComponentDefinition.Parameters(1).Value = 150.0
             oPart.Save()
             Assert.Equal("Hubhoehe:150", Prop(oPart, "Designparameter"))
         End Using
@@ -73,7 +73,7 @@ Public Class EventTests
         Assert.Equal("2,500000", Prop(oSaved, "Masse"))
         Assert.Equal("0,320000", Prop(oSaved, "Volumen"))
         Assert.Equal("(1|2|0)", Prop(oSaved, "Schwerpunkt"))
-        Assert.Contains("Breite:mm:", Prop(oSaved, "Benutzerparameter"))
+        Assert.StartsWith("Breite:mm:", Prop(oSaved, "Benutzerparameter"))
         Assert.Equal("1", Prop(oSaved, "Arbeitsschritte"))
         Assert.Equal("2", Prop(oSaved, "Speicherungen"))
         Assert.Equal("Hubwagen44", Prop(oSaved, "Letztes Projekt"))
