@@ -216,7 +216,7 @@ Partial Public Class ALTEREL
             INI_DeleteValue(sSection, keys(nKey), sIniFile)
         Next
         keys = INI_ReadSectionKeys(sSection, sIniFile)
-        Return keys.GetUpperBound(0) = 0
+        Return keys.GetUpperBound(0) = -1
     End Function
     Public Function INI_CopySection(psSection As String, psOldFile As String, psNewFile As String)
         Dim KeysOldFile As String()
@@ -387,9 +387,9 @@ Partial Public Class ALTEREL
 
         If isEmpty(psCourseID) Then psCourseID = CourseID()
         If isEmpty(psSection) Then
-            psSection = CourseID()
+            psSection = psCourseID
         Else
-            If areNotEqual(psSection, CourseID()) Then bSigningRequired = False
+            If areNotEqual(psSection, psCourseID) Then bSigningRequired = False
         End If
         If Not isValidReportingFile(sReportingFile, psCourseID) And pbCheckValidity Then ReBuildReportFile()
 

@@ -404,6 +404,7 @@ Partial Public Class ALTEREL
 
         If Not oDoc.IsModifiable Then
             CAD44MessageBox("File is not modifiable", 0, 0, "center", "center", 0, 0, "center", 0, "", "", "", -1, "")
+            oDoc.Close()
             Return False
         End If
         Dim oPropertySets As PropertySets = oDoc.PropertySets
@@ -464,6 +465,7 @@ Partial Public Class ALTEREL
         End If
         ' Without FlushToFile, the changes would not be saved to the file.
         oPropertySets.FlushToFile()
+        oDoc.Close()
         Return bWriten
 
     End Function

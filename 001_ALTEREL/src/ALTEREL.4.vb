@@ -245,11 +245,11 @@ Partial Public Class ALTEREL
             sName = oProperty.Name
             sName = sName.ToLower
             ' Matching ignores case. A matched entry is blanked so it is not added again;
-            ' properties not in the list are removed.
+            ' properties not in the list are removed from the own set only, the user's stay.
             n = Array.IndexOf(asPropertySetItems, oProperty.Name.ToLower)
             If n > -1 Then
                 asPropertySetItems(n) = ""
-            Else
+            ElseIf areNotEqual(sCAD44PropertySet, csUserPropertySet) Then
                 oProperty.Delete()
             End If
         Next

@@ -452,7 +452,7 @@ Partial Public Class ALTEREL
         End If
 
         sDebugProcedure = "ComponentToUpper"
-        sDebugProcedure = "Start ComponentToUpper"
+        sDebugPlace = "Start ComponentToUpper"
         lsComponentToUpper = ""
         lsSpecial = csIgnoreAtEnd 'this characters should be ignored at the end
         ' "#" marks the end of the name, so liPosition starts at the name length when the name
@@ -537,7 +537,7 @@ Partial Public Class ALTEREL
         Dim lsServer As String = ""
 
         If psFile.IndexOf("\") > -1 Then
-            lsFile = Mid(psFile, psFile.LastIndexOf("\") + 1)
+            lsFile = Mid(psFile, psFile.LastIndexOf("\") + 2)
             lsServer = Strings.Left(psFile, psFile.LastIndexOf("\"))
         End If
 

@@ -28,8 +28,8 @@ Partial Public Class ALTEREL
         Dim sName As String = psFile
         Dim sPath As String = ""
         If psFile.IndexOf("\") > -1 Then
-            sName = Mid(psFile, psFile.LastIndexOf("\") + 1)
-            sPath = Left(psFile, psFile.LastIndexOf("\"))
+            sName = Mid(psFile, psFile.LastIndexOf("\") + 2)
+            sPath = Left(psFile, psFile.LastIndexOf("\") + 1)
         End If
 
         ' With "?" the first of ?, !, + and _ found in the name is used, in that order. Only one

@@ -141,10 +141,10 @@ Partial Public Class ALTEREL
         psContent = "MIME-Version:  1.0" + ControlChars.CrLf
         psContent = psContent + "From:           " + CourseID("", "", "", "", "") + "@mail.example" + ControlChars.CrLf
         psContent = psContent + "To: tutor@mail.example" + ControlChars.CrLf
-        psContent = psContent + "Date :  21 Jun 2020 18:04:17 +0200" + ControlChars.CrLf
+        psContent = psContent + "Date:           " + DateTimeOffset.Now.ToString("ddd, dd MMM yyyy HH:mm:ss ", Globalization.CultureInfo.InvariantCulture) + DateTimeOffset.Now.ToString("zzz").Replace(":", "") + ControlChars.CrLf
         psContent = psContent + "Subject:        " + psSubject + ControlChars.CrLf
-        psContent = psContent + "Content-Type: Text/ plain; charset=us-ascii" + ControlChars.CrLf
-        psContent = psContent + "Content-Transfer - Encoding: quoted-printable" + ControlChars.CrLf
+        psContent = psContent + "Content-Type: text/plain; charset=utf-8" + ControlChars.CrLf
+        psContent = psContent + "Content-Transfer-Encoding: 8bit" + ControlChars.CrLf
         psContent = psContent + ControlChars.CrLf
         psContent = psContent + psBody + ControlChars.CrLf
 
@@ -407,10 +407,8 @@ Partial Public Class ALTEREL
         Dim oUri As Uri
         If Not psPort = "" Then
             oUri = New Uri(psAddress)
-            Dim baseUri As String
-            baseUri = oUri.Host
-
-            Return psAddress.Replace(baseUri, baseUri + ":" + psPort)
+            If Not oUri.IsDefaultPort Then Return psAddress
+            Return New UriBuilder(oUri) With {.Port = CInt(psPort)}.Uri.AbsoluteUri
         Else
             Return psAddress
         End If

@@ -97,6 +97,7 @@ Partial Public Class ALTEREL
                 End If
             Next
         End If
+        objProc.Dispose()
         If bWrite Then
             bWrite = Not INI_ExistsSection("Netzwerkpfade-" & sCourseEnvironment, sUserIniFile)
         End If
@@ -116,7 +117,6 @@ Partial Public Class ALTEREL
         Dim sStartPath As String = My.Computer.FileSystem.GetFileInfo(psStartFile).FullName
         sStartPath = My.Computer.FileSystem.GetFileInfo(sStartPath).DirectoryName
         Dim sEndPath As String = My.Computer.FileSystem.GetFileInfo(psEndFile).FullName
-        sEndPath = My.Computer.FileSystem.GetFileInfo(sEndPath).DirectoryName
         Dim sResult As String = ""
         Dim iPos As Integer = sStartPath.Length
         Do While Not sEndPath.StartsWith(sStartPath) And isNotEmpty(sStartPath) And iPos > -1
@@ -127,7 +127,7 @@ Partial Public Class ALTEREL
             End If
         Loop
         If iPos > -1 Then
-            sEndPath = sEndPath.Replace(sStartPath, "")
+            sEndPath = sEndPath.Replace(sStartPath, "").TrimStart(Path.DirectorySeparatorChar)
             sResult = sResult & sEndPath
         Else
             sResult = psEndFile

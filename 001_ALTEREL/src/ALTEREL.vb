@@ -1590,7 +1590,7 @@ Partial Public Class ALTEREL
 #Region "Windows API/Global Variable(s) for WNetGetConnection"
     ' Retrieve remote name of a connected network resource
     Private Declare Function WNetGetConnection Lib "mpr.dll" Alias "WNetGetConnectionA" (ByVal lpszLocalName As String,
-         ByVal lpszRemoteName As String, ByVal cbRemoteName As Long) As Long
+         ByVal lpszRemoteName As String, ByRef cbRemoteName As Integer) As Integer
 
 #End Region
 

@@ -181,9 +181,7 @@ Partial Public Class ALTEREL
         bCheckContentCenterPath = CBool(INI_ReadBoolValueEnvironment("Pruefungen", "CheckContentCenterPath", "Y", psUseINIFile))
         bForceContentCenterPath = CBool(INI_ReadBoolValueEnvironment("Pruefungen", "ForceContentCenterPath", "N", psUseINIFile))
         bCheckFileInProjectPath = CBool(INI_ReadBoolValueEnvironment("Pruefungen", "CheckFileInProjectPath", "Y", psUseINIFile))
-        ' The key is read exactly as spelled here, so an INI entry must use this spelling to take
-        ' effect.
-        bForceFileInProjectPath = CBool(INI_ReadBoolValueEnvironment("Pruefungen", "ForcFileIneProjectPath", "N", psUseINIFile))
+        bForceFileInProjectPath = CBool(INI_ReadBoolValueEnvironment("Pruefungen", "ForceFileInProjectPath", "N", psUseINIFile))
 
         bCheckItemTests = CBool(INI_ReadBoolValueEnvironment("Pruefungen", "CheckItemTests", "Y", psUseINIFile))
         bForceItemTests = CBool(INI_ReadBoolValueEnvironment("Pruefungen", "ForceItemTests", "N", psUseINIFile))

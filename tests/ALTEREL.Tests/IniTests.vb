@@ -27,7 +27,7 @@ Public Class IniTests
             Assert.Equal("weg", oAlterel.INI_ReadValue("Kurs", "Aktiv", "weg", sFile))
 
             ' Geleerter Abschnitt: keine Schlüssel mehr, der Abschnitt selbst bleibt
-            oAlterel.INI_EmptySection("Intern", sFile)
+            Assert.True(oAlterel.INI_EmptySection("Intern", sFile))
             Assert.Empty(oAlterel.INI_ReadSectionKeys("Intern", sFile))
             Assert.Equal("", oAlterel.INI_ReadValue("Intern", "FingerPrint", "", sFile))
 

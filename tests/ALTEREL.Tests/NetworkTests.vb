@@ -27,7 +27,7 @@ Public Class NetworkTests
             Assert.Equal("S:\x.ipt", oAlterel.Translate2UNC("S:\x.ipt"))
             Assert.Equal("\\cad44srv\alterel\home;t:\home", oAlterel.INI_ReadValue("Netzwerkpfade-PPS", "H", "", oSettings.sUserIni))
 
-            Assert.Equal(Path.DirectorySeparatorChar & "sub", CStr(oAlterel.GetRelativePath(Path.Combine(oSettings.sRoot, "a.ipt"), Path.Combine(oSettings.sRoot, "sub", "b.ipt"))))
+            Assert.Equal(Path.Combine("sub", "b.ipt"), CStr(oAlterel.GetRelativePath(Path.Combine(oSettings.sRoot, "a.ipt"), Path.Combine(oSettings.sRoot, "sub", "b.ipt"))))
 
             Assert.False(oAlterel.ExistsWindow("ALTEREL Fenstertest"))
             Using oForm As New Form With {.Text = "ALTEREL Fenstertest"}

@@ -61,6 +61,13 @@ Public Class PropertyTests
             oAlterel.FilliPropertiesComboBox(oComboBox, sFile)
             Assert.Subset(New HashSet(Of Object)(oComboBox.Items.Cast(Of Object)), New HashSet(Of Object)({"Part Number", "Generator", "Pruefer"}))
 
+            ' Debug-Stufe über 2: die ALTEREL-Eigenschaften kommen zu den Benutzereigenschaften, deren eigene bleiben
+            Dim oUserDoc As New Inventor.PartDocument
+            oUserDoc.PropertySets("Inventor User Defined Properties").Add("Meier", "Kunde")
+            oAlterel.iDebugLevel = 3
+            oAlterel.AddCAD44PropertySet(oUserDoc.PropertySets)
+            Assert.Equal({"Meier", "1.08"}, {"Kunde", "Version"}.Select(Function(s) oUserDoc.PropertySets("Inventor User Defined Properties")(s).Value))
+
             ' Im Addin liest ALTEREL keine Dateieigenschaften
             Assert.Equal("", oSettings.Start().GetProp(sFile, "Generator"))
         End Using

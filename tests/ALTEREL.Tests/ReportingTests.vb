@@ -51,6 +51,10 @@ Public Class ReportingTests
             Assert.False(oAlterel.isValidReportingFile(sReport, sCourseID))
             oAlterel.SignReportingFileWithTransfer("Hubwagen.II")
             Assert.True(oAlterel.isValidReportingFile(sReport, sCourseID))
+            ' Löschen unter einer anderen Kurs-ID trifft deren Abschnitt
+            oAlterel.REPORTING_WriteValue("Hubwagen.I", "OK", False, "", "", "A:07:2:Hubwagen44")
+            Assert.True(oAlterel.REPORTING_DeleteValue("Hubwagen.I", False, "", "", "A:07:2:Hubwagen44", False))
+            Assert.Equal({"weg", "OK"}, {oAlterel.REPORTING_ReadValue("Hubwagen.I", "weg", "A:07:2:Hubwagen44"), oAlterel.REPORTING_ReadValue("Hubwagen.I", "")})
             Assert.True(oAlterel.REPORTING_DeleteSection(True, "Betreuer"))
             Assert.Equal("weg", oAlterel.REPORTING_ReadValue("Notiz", "weg", "Betreuer"))
             Assert.True(oAlterel.REPORTING_DeleteSection())

@@ -133,7 +133,7 @@ Public Class EventTests
 
     <Fact>
     Public Sub OpenOutsideTheProjectIsRefusedWhenForced()
-        Start("ForcFileIneProjectPath=Y")   'the key as ALTEREL reads it
+        Start("ForceFileInProjectPath=Y")
         Dim sOutside As String = PartFile(oHost.sRoot & "\fremd\Teil.ipt", "CAD44ID=A:07:1:Hubwagen44", "Lieferant=A:07:1:Hubwagen44")
         Using oDialogs As New DialogAnswers()
             Dim oDoc As Document = oDocs.Open(sOutside)
