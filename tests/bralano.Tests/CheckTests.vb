@@ -147,6 +147,12 @@ Public Class CheckTests
         asExpected = {"passend;a;b;Mate::;False;False;False;"}
         Special("Constraint", iFound, asExpected, asFound)
         Assert.Equal({1, "", ""}, {iFound, asExpected(0), asFound(0)})
+        ' An unavailable mate is one bare mate, however many identical ones are expected
+        iFound = 0
+        asExpected = {"passend;a;b;Mate::;False;False;False;", "passend;a;b;Mate::;False;False;False;"}
+        asFound = {"passend;a;b;Mate:Unavailable:;False;False;False;"}
+        Special("Constraint", iFound, asExpected, asFound)
+        Assert.Equal({1, "passend;a;b;Mate::;False;False;False;", ""}, {iFound, asExpected(0), asExpected(1)})
 
         ' SomeTimesFlexible accepts flexible or not; otherwise a flexible component is not a rigid one
         iFound = 0
@@ -161,6 +167,11 @@ Public Class CheckTests
         asFound = {"arbeitsebene4;arbeitsebene;", "arbeitsebene5;arbeitsebene;"}
         Assert.Contains("Matchende Anzahl von Arbeitsebenen", Special("ConstElem", iFound, asExpected, asFound))
         Assert.Equal({2, "", ""}, {iFound, asExpected(0), asFound(0)})
+        ' An expected entry without separator is not counted and stays
+        asExpected = {"arbeitsebene1;arbeitsebene;", "arbeitsebene3"}
+        asFound = {"arbeitsebene4;arbeitsebene;"}
+        Assert.Contains("Matchende Anzahl von Arbeitsebenen", Special("ConstElem", iFound, asExpected, asFound))
+        Assert.Equal({"arbeitsebene3", ""}, asExpected)
         asExpected = {"arbeitsebene1;arbeitsebene;"}
         asFound = {"arbeitsebene4;arbeitsebene;", "arbeitsebene5;arbeitsebene;"}
         Assert.Equal("", Special("ConstElem", iFound, asExpected, asFound))
@@ -199,6 +210,10 @@ Public Class CheckTests
 
         Expect("Komponenten:Plattena_zb.c.iam", "platte#1;part;Grounded@(0|0|0);;;", "platte#2;part;;;;")
         Assert.Matches("(?s)früheren Version a .*Diese Version ist erreicht, die letzte Version ist c.*Komponente-Test erfolgreich", Click("UIRibbonCAD44CCO").Last())
+
+        ' More matches than the earlier version recorded: the end version is checked
+        Expect("Komponenten:Plattena_zb.c.iam", "platte#1;part;Grounded@(0|0|0);;;")
+        Assert.Matches("(?s)Fehlende Komponenten.*Platte:3", Click("UIRibbonCAD44CCO").Last())
     End Sub
 
 End Class

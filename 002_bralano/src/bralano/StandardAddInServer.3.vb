@@ -397,7 +397,7 @@ Partial Public Class StandardAddInServer
         If cad44instance.bCheckTemplatesPath Then
             Dim bTemp As Boolean = True
             If cad44instance.iActiveProjectIndex > -1 AndAlso cad44instance.isEmpty(cad44instance.asProjects(cad44instance.iActiveProjectIndex, 6)) Then
-                If m_inventorApplication.DesignProjectManager.ActiveDesignProject.TemplatesPathOverridden Then bTemp = False
+                If m_inventorApplication.DesignProjectManager.ActiveDesignProject.TemplatesPathOverridden Then bTemp = False : bActualProjectOK = False
             Else
                 If cad44instance.iActiveProjectIndex > -1 Then
                     If cad44instance.areNotEqual(cad44instance.asProjects(cad44instance.iActiveProjectIndex, 6).ToLower, m_inventorApplication.DesignProjectManager.ActiveDesignProject.TemplatesPath.ToLower) Then

@@ -541,7 +541,7 @@ EndConstraints:
                             sDerivatedFile = cad44instance.DetermineDerivatedFile(sActualFile.Replace(GetWorkSpacePath(), ""), Chr(i), "?", "_")
                             sPreviousVersion = Chr(i)
                             iCheckedItem = i
-                            iPrevVersionMatchesCount = astrOptions.GetLength(0)
+                            iPrevVersionMatchesCount = astrOptions.GetUpperBound(0)
                             If cad44instance.isNotEmpty(astrOptions(0)) Then
                                 iPrevVersionMatchesCount = iPrevVersionMatchesCount + 1
                             End If

@@ -478,7 +478,7 @@ Partial Public Class StandardAddInServer
                             newConstraintUserControl.ValueMaxValueLabel.ForeColor = cad44instance.colStop
                             newConstraintUserControl.ExpectedMaxCheckBox.ForeColor = cad44instance.colGo
                             newConstraintUserControl.ExpectedMaxCheckBox.BackColor = cad44instance.colGo
-                            newConstraintUserControl.ExpectedMaxCheckBox.Checked = True
+                            newConstraintUserControl.ExpectedMaxCheckBox.Checked = False
                             newConstraintUserControl.ExpectedMaxCheckBox.Visible = True
                             iDifference += 1
                         ElseIf cad44instance.areEqual(saSingleAdditionalConstraint(0), "True") And cad44instance.areEqual(saSingleMissingConstraint(0), "True") Then
@@ -515,7 +515,7 @@ Partial Public Class StandardAddInServer
                             newConstraintUserControl.ValueMinValueLabel.ForeColor = cad44instance.colStop
                             newConstraintUserControl.ExpectedMinCheckBox.ForeColor = cad44instance.colGo
                             newConstraintUserControl.ExpectedMinCheckBox.BackColor = cad44instance.colGo
-                            newConstraintUserControl.ExpectedMinCheckBox.Checked = True
+                            newConstraintUserControl.ExpectedMinCheckBox.Checked = False
                             newConstraintUserControl.ExpectedMinCheckBox.Visible = True
                             iDifference += 1
                         ElseIf cad44instance.areEqual(saSingleAdditionalConstraint(0), "True") And cad44instance.areEqual(saSingleMissingConstraint(0), "True") Then

@@ -213,7 +213,7 @@ Partial Public Class StandardAddInServer
                 If poPartComp.ReferenceComponents.DerivedPartComponents.Count <> 0 Then
                     sErrorMessage = cad44instance.GetText("Derived_Parts_Exist", "Im Bauteil sind abgeleitete Komponenten vorhanden." & vbNewLine & vbNewLine, "", "", "")
                     For i = 1 To poPartComp.ReferenceComponents.DerivedPartComponents.Count
-                        sErrorMessage += poPartComp.ReferenceComponents.DerivedPartComponents(i).Name
+                        sErrorMessage += poPartComp.ReferenceComponents.DerivedPartComponents(i).Name & vbNewLine
                     Next
                     sGeometryErrors += "DP;"
                     bResult = bResult And ignoreCheck(cad44instance.bForceDerivedParts, sFile, "025")

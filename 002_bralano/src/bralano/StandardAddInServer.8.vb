@@ -120,7 +120,7 @@ Namespace bralano
 		Dim ocParameters As Inventor.Parameters
 
 		If (m_InventorApplication.ActiveDocument is nothing) then
-			return false
+			return ""
 		else
 			'Document erzeugen
 			If m_InventorApplication.ActiveDocument.DocumentType = _
@@ -358,6 +358,7 @@ Namespace bralano
 								pasInventorConstraintNames (iTest) = ""
 								pasExpectedData(iIndexExp) = "" 
 								piFounditems +=1
+								Exit For
 							End If 
 								
 							For iLoop2 as Integer = 0 To cad44instance.asSolutionTypes.GetUpperBound(0)
@@ -671,7 +672,7 @@ Namespace bralano
 				sMatchReport &= cad44instance.GetText("Matching_No_WorkPoints", "Matchende Anzahl von Arbeitspunkten gefunden" & vbCrLf & vbCrLf, "", "", "")
 				sMatchReport &= "    " & cad44instance.GetText("Expected", "Erwartet:", "", "", "") 
 				For iExpect As Integer = 0 To pasExpectedData.GetUpperBound(0) 
-					If Not cad44instance.isEmpty(pasExpectedData(iExpect)) Then 
+					If Not cad44instance.isEmpty(pasExpectedData(iExpect)) AndAlso pasExpectedData(iExpect).IndexOf(";") > -1 Then 
 						Dim asParrams As String() = Split(pasExpectedData(iExpect), ";", -1, vbBinaryCompare) 
 						sCompare = asParrams(1).ToLower()
 						If cad44instance.areEqual (sCompare ,  "arbeitspunkt") Then
@@ -701,7 +702,7 @@ Namespace bralano
 				sMatchReport &= cad44instance.GetText("Matching_No_WorkAxises", "Matchende Anzahl von Arbeitsachsen gefunden" & vbCrLf & vbCrLf, "", "", "")
 				sMatchReport &= "    " & cad44instance.GetText("Expected", "Erwartet:", "", "", "") 
 				For iExpect As Integer = 0 To pasExpectedData.GetUpperBound(0) 
-					If Not cad44instance.isEmpty(pasExpectedData(iExpect)) Then 
+					If Not cad44instance.isEmpty(pasExpectedData(iExpect)) AndAlso pasExpectedData(iExpect).IndexOf(";") > -1 Then 
 						Dim asParrams As String() = Split(pasExpectedData(iExpect), ";", -1, vbBinaryCompare) 
 						sCompare = asParrams(1).ToLower()
 						If cad44instance.areEqual (sCompare ,  "arbeitsachse") Then
@@ -731,7 +732,7 @@ Namespace bralano
 				sMatchReport &= cad44instance.GetText("Matching_No_WorkPlanes", "Matchende Anzahl von Arbeitsebenen gefunden" & vbCrLf & vbCrLf, "", "", "")
 				sMatchReport &= "    " & cad44instance.GetText("Expected", "Erwartet:", "", "", "") 
 				For iExpect As Integer = 0 To pasExpectedData.GetUpperBound(0) 
-					If Not cad44instance.isEmpty(pasExpectedData(iExpect)) Then 
+					If Not cad44instance.isEmpty(pasExpectedData(iExpect)) AndAlso pasExpectedData(iExpect).IndexOf(";") > -1 Then 
 						Dim asParrams As String() = Split(pasExpectedData(iExpect), ";", -1, vbBinaryCompare) 
 						sCompare = asParrams(1).ToLower()
 						If cad44instance.areEqual (sCompare ,  "arbeitsebene") Then

@@ -353,6 +353,7 @@ Partial Public Class _
         ' Read after the modal dialog closes; the class field carries the user's choice back to
         ' the caller.
         bContinue = frmConstElem.bContinue
+        frmConstElem.Dispose()
     End Sub
     Public Function GetExpectedData(
                 ByVal psActualFile As String,
