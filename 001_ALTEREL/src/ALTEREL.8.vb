@@ -141,7 +141,7 @@ Partial Public Class ALTEREL
         psContent = "MIME-Version:  1.0" + ControlChars.CrLf
         psContent = psContent + "From:           " + CourseID("", "", "", "", "") + "@mail.example" + ControlChars.CrLf
         psContent = psContent + "To: tutor@mail.example" + ControlChars.CrLf
-        psContent = psContent + "Date:           " + DateTimeOffset.Now.ToString("ddd, dd MMM yyyy HH:mm:ss ", Globalization.CultureInfo.InvariantCulture) + DateTimeOffset.Now.ToString("zzz").Replace(":", "") + ControlChars.CrLf
+        psContent = psContent + "Date:           " + DateTime.UtcNow.ToString("r") + ControlChars.CrLf
         psContent = psContent + "Subject:        " + psSubject + ControlChars.CrLf
         psContent = psContent + "Content-Type: text/plain; charset=utf-8" + ControlChars.CrLf
         psContent = psContent + "Content-Transfer-Encoding: 8bit" + ControlChars.CrLf
