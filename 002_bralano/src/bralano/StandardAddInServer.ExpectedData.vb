@@ -8,8 +8,7 @@ Imports Microsoft.Win32
 Imports System.IO
 
 Namespace bralano
-Partial Public Class _
-    StandardAddInServer
+Partial Public Class StandardAddInServer
     Implements Inventor.ApplicationAddInServer
 
     ''' <summary>
