@@ -106,29 +106,28 @@ Partial Public Class StandardAddInServer
                     End If
                     newConstraintUserControl.ValueSelection2Label.Text = cad44instance.PrettifyComponent(sSingleAdditionalConstraint, True, "", True)
                 Case 3
-                    ' Here the array names are swapped relative to their sources.
-                    ' saSingleMissingConstraint holds the descriptor of psAdditionalConstraint
-                    ' (the shown value), and saSingleAdditionalConstraint holds the one of
+                    ' saSingleAdditionalConstraint holds the descriptor of psAdditionalConstraint
+                    ' (the shown value), and saSingleMissingConstraint holds the one of
                     ' psMissingConstraint (the expected value). The same holds in the limit cases
                     ' below.
-                    Dim saSingleMissingConstraint() As String = sSingleAdditionalConstraint.Split(":")
-                    Dim saSingleAdditionalConstraint() As String = sSingleMissingConstraint.Split(":")
+                    Dim saSingleAdditionalConstraint() As String = sSingleAdditionalConstraint.Split(":")
+                    Dim saSingleMissingConstraint() As String = sSingleMissingConstraint.Split(":")
                     Dim sMissingName As String
 
                     ' This fills the type, mode and offset labels from the actual descriptor.
                     ' Mate, Tangent and Insert keep their offset in part 2. Flush keeps it in part
                     ' 1. Angle keeps its value in part 6. A type not listed here leaves the labels
                     ' as designed.
-                    Select Case saSingleMissingConstraint(0)
+                    Select Case saSingleAdditionalConstraint(0)
                         Case "Mate"
-                            newConstraintUserControl.ValueTypeLabel.Text = cad44instance.TranslateConstraintName(saSingleMissingConstraint(0), False)
-                            newConstraintUserControl.ValueOffsetLabel.Text = saSingleMissingConstraint(2)
+                            newConstraintUserControl.ValueTypeLabel.Text = cad44instance.TranslateConstraintName(saSingleAdditionalConstraint(0), False)
+                            newConstraintUserControl.ValueOffsetLabel.Text = saSingleAdditionalConstraint(2)
                             ' Only these three mode words are translated. Any other mode shows the
                             ' translated type name instead.
-                            If cad44instance.areEqual(saSingleMissingConstraint(1), "Aligned") Or cad44instance.areEqual(saSingleMissingConstraint(1), "Opposed") Or cad44instance.areEqual(saSingleMissingConstraint(1), "Undirected") Then
-                                newConstraintUserControl.ValueModusLabel.Text = cad44instance.GetText(saSingleMissingConstraint(1), saSingleMissingConstraint(1), "", "", "")
+                            If cad44instance.areEqual(saSingleAdditionalConstraint(1), "Aligned") Or cad44instance.areEqual(saSingleAdditionalConstraint(1), "Opposed") Or cad44instance.areEqual(saSingleAdditionalConstraint(1), "Undirected") Then
+                                newConstraintUserControl.ValueModusLabel.Text = cad44instance.GetText(saSingleAdditionalConstraint(1), saSingleAdditionalConstraint(1), "", "", "")
                             Else
-                                newConstraintUserControl.ValueModusLabel.Text = cad44instance.TranslateConstraintName(saSingleMissingConstraint(0), False)
+                                newConstraintUserControl.ValueModusLabel.Text = cad44instance.TranslateConstraintName(saSingleAdditionalConstraint(0), False)
                             End If
 
                         ' Flush is displayed as type Mate with mode Flush. This makes a Mate/Flush
@@ -136,47 +135,47 @@ Partial Public Class StandardAddInServer
                         ' shows up in the mode instead.
                         Case "Flush"
                             newConstraintUserControl.ValueTypeLabel.Text = cad44instance.TranslateConstraintName("Mate", False)
-                            newConstraintUserControl.ValueOffsetLabel.Text = saSingleMissingConstraint(1)
-                            newConstraintUserControl.ValueModusLabel.Text = cad44instance.TranslateConstraintName(saSingleMissingConstraint(0), False)
+                            newConstraintUserControl.ValueOffsetLabel.Text = saSingleAdditionalConstraint(1)
+                            newConstraintUserControl.ValueModusLabel.Text = cad44instance.TranslateConstraintName(saSingleAdditionalConstraint(0), False)
                         Case "Angle"
-                            newConstraintUserControl.ValueTypeLabel.Text = cad44instance.TranslateConstraintName(saSingleMissingConstraint(0), False)
+                            newConstraintUserControl.ValueTypeLabel.Text = cad44instance.TranslateConstraintName(saSingleAdditionalConstraint(0), False)
                             newConstraintUserControl.OffsetLabel.Text = cad44instance.GetText("Angle", "Winkel", "", "", "")
                             ' An Angle descriptor needs at least 7 colon parts, because the angle
                             ' value is read from part 6.
-                            newConstraintUserControl.ValueOffsetLabel.Text = saSingleMissingConstraint(6)
+                            newConstraintUserControl.ValueOffsetLabel.Text = saSingleAdditionalConstraint(6)
 
                             ' The angle is directed when part 1 is "True" and the reference vector
                             ' in part 5 is empty. A directed angle has no usable offset or limits,
                             ' so those checkboxes are disabled.
-                            If cad44instance.areEqual(saSingleMissingConstraint(1), "True") And cad44instance.isEmpty(saSingleMissingConstraint(5)) Then
+                            If cad44instance.areEqual(saSingleAdditionalConstraint(1), "True") And cad44instance.isEmpty(saSingleAdditionalConstraint(5)) Then
                                 newConstraintUserControl.ValueModusLabel.Text = cad44instance.GetText("Directed", "Gerichteter Winkel", "", "", "")
                                 newConstraintUserControl.ValueOffsetCheckBox.Enabled = False
                                 newConstraintUserControl.UseOffsetLabel.Enabled = False
                                 newConstraintUserControl.ValueMinCheckBox.Enabled = False
                                 newConstraintUserControl.ValueMaxCheckBox.Enabled = False
-                            ElseIf cad44instance.areEqual(saSingleMissingConstraint(2), "True") Then
+                            ElseIf cad44instance.areEqual(saSingleAdditionalConstraint(2), "True") Then
                                 newConstraintUserControl.ValueModusLabel.Text = cad44instance.GetText("Direction_1_Reversed", "Ungeleiteter Winkel", "", "", "")
                             Else
                                 newConstraintUserControl.ValueModusLabel.Text = cad44instance.GetText("Direction_2_Reversed", "Expliziter Referenzvektor", "", "", "")
                                 newConstraintUserControl.Selection3Label.Visible = True
                                 newConstraintUserControl.Selection3Label.Text = cad44instance.GetText("ReferenceVector", "Referenzvektor", "", "", "")
                                 newConstraintUserControl.ValueSelection3Label.Visible = True
-                                newConstraintUserControl.ValueSelection3Label.Text = cad44instance.PrettifyComponent(saSingleMissingConstraint(5), True, "", True)
+                                newConstraintUserControl.ValueSelection3Label.Text = cad44instance.PrettifyComponent(saSingleAdditionalConstraint(5), True, "", True)
                             End If
 
                         Case "Tangent"
-                            newConstraintUserControl.ValueTypeLabel.Text = cad44instance.TranslateConstraintName(saSingleMissingConstraint(0), False)
-                            newConstraintUserControl.ValueOffsetLabel.Text = saSingleMissingConstraint(2)
+                            newConstraintUserControl.ValueTypeLabel.Text = cad44instance.TranslateConstraintName(saSingleAdditionalConstraint(0), False)
+                            newConstraintUserControl.ValueOffsetLabel.Text = saSingleAdditionalConstraint(2)
 
-                            If cad44instance.areEqual(saSingleMissingConstraint(1), "True") Then
+                            If cad44instance.areEqual(saSingleAdditionalConstraint(1), "True") Then
                                 newConstraintUserControl.ValueModusLabel.Text = cad44instance.GetText("Inside", "Innerhalb", "", "", "")
                             Else
                                 newConstraintUserControl.ValueModusLabel.Text = cad44instance.GetText("Outside", "Außerhalb", "", "", "")
                             End If
                         Case "Insert"
-                            newConstraintUserControl.ValueTypeLabel.Text = cad44instance.TranslateConstraintName(saSingleMissingConstraint(0), False)
-                            newConstraintUserControl.ValueOffsetLabel.Text = saSingleMissingConstraint(2)
-                            If cad44instance.areEqual(saSingleMissingConstraint(1), "True") Then
+                            newConstraintUserControl.ValueTypeLabel.Text = cad44instance.TranslateConstraintName(saSingleAdditionalConstraint(0), False)
+                            newConstraintUserControl.ValueOffsetLabel.Text = saSingleAdditionalConstraint(2)
+                            If cad44instance.areEqual(saSingleAdditionalConstraint(1), "True") Then
                                 newConstraintUserControl.ValueModusLabel.Text = cad44instance.GetText("Axis_Opposed", "Entgegengesetzt", "", "", "")
                             Else
                                 newConstraintUserControl.ValueModusLabel.Text = cad44instance.GetText("Axis_Same_Direction", "Ausgerichtet", "", "", "")
@@ -184,15 +183,15 @@ Partial Public Class StandardAddInServer
                         ' Symmetry has no offset or limits, so those controls are hidden. Part 2
                         ' holds the symmetry plane, which is shown in the third selection row.
                         Case "Symmetry"
-                            newConstraintUserControl.ValueTypeLabel.Text = cad44instance.TranslateConstraintName(saSingleMissingConstraint(0), False)
+                            newConstraintUserControl.ValueTypeLabel.Text = cad44instance.TranslateConstraintName(saSingleAdditionalConstraint(0), False)
                             newConstraintUserControl.OffsetLabel.Visible = False
                             newConstraintUserControl.ValueOffsetLabel.Visible = False
                             newConstraintUserControl.Selection3Label.Visible = True
                             newConstraintUserControl.Selection3Label.Text = cad44instance.GetText("Symmetry_Plane", "Symmetrieebene", "", "", "")
                             newConstraintUserControl.ValueSelection3Label.Visible = True
-                            newConstraintUserControl.ValueSelection3Label.Text = cad44instance.PrettifyComponent(saSingleMissingConstraint(2), True, "", False)
+                            newConstraintUserControl.ValueSelection3Label.Text = cad44instance.PrettifyComponent(saSingleAdditionalConstraint(2), True, "", False)
 
-                            If cad44instance.areEqual(saSingleMissingConstraint(1), "True") Then
+                            If cad44instance.areEqual(saSingleAdditionalConstraint(1), "True") Then
                                 newConstraintUserControl.ValueModusLabel.Text = cad44instance.GetText("Normals_Opposed", "Entgegengesetzt", "", "", "")
                             Else
                                 newConstraintUserControl.ValueModusLabel.Text = cad44instance.GetText("Normals_Same_Direction", "Ausgerichtet", "", "", "")
@@ -248,10 +247,10 @@ Partial Public Class StandardAddInServer
 
                     ' The expected Flush is mapped to the Mate name so that it matches how the
                     ' actual type was displayed above.
-                    If cad44instance.areEqual(saSingleAdditionalConstraint(0), "Flush") Then
+                    If cad44instance.areEqual(saSingleMissingConstraint(0), "Flush") Then
                         sMissingName = cad44instance.TranslateConstraintName("Mate", False)
                     Else
-                        sMissingName = cad44instance.TranslateConstraintName(saSingleAdditionalConstraint(0), False)
+                        sMissingName = cad44instance.TranslateConstraintName(saSingleMissingConstraint(0), False)
                     End If
                     ' Types are compared by their translated display text. On a type mismatch no
                     ' mode, offset or vector details are compared.
@@ -263,35 +262,35 @@ Partial Public Class StandardAddInServer
                     Else
                         ' From here on the types match, so the branch taken follows the expected
                         ' descriptor.
-                        Select Case saSingleAdditionalConstraint(0)
+                        Select Case saSingleMissingConstraint(0)
                             Case "Mate"
                                 Dim sValue As String = ""
                                 ' If the expected Mate mode is "DoesNotMatter", the actual mode
                                 ' text is copied, so the mode is never flagged.
-                                If Not cad44instance.isEmpty(saSingleAdditionalConstraint(1)) Then
-                                    If cad44instance.areEqual(saSingleAdditionalConstraint(1), "Aligned") Or cad44instance.areEqual(saSingleAdditionalConstraint(1), "Opposed") Or cad44instance.areEqual(saSingleAdditionalConstraint(1), "Undirected") Then
-                                        sValue = cad44instance.GetText(saSingleAdditionalConstraint(1), saSingleAdditionalConstraint(1), "", "", "")
-                                    ElseIf cad44instance.areEqual(saSingleAdditionalConstraint(1), "DoesNotMatter") Then
+                                If Not cad44instance.isEmpty(saSingleMissingConstraint(1)) Then
+                                    If cad44instance.areEqual(saSingleMissingConstraint(1), "Aligned") Or cad44instance.areEqual(saSingleMissingConstraint(1), "Opposed") Or cad44instance.areEqual(saSingleMissingConstraint(1), "Undirected") Then
+                                        sValue = cad44instance.GetText(saSingleMissingConstraint(1), saSingleMissingConstraint(1), "", "", "")
+                                    ElseIf cad44instance.areEqual(saSingleMissingConstraint(1), "DoesNotMatter") Then
                                         sValue = newConstraintUserControl.ValueModusLabel.Text
                                     Else
-                                        sValue = cad44instance.TranslateConstraintName(saSingleAdditionalConstraint(0), False)
+                                        sValue = cad44instance.TranslateConstraintName(saSingleMissingConstraint(0), False)
                                     End If
                                 Else
                                     ' If the expected mode is empty and the actual mode is
                                     ' Aligned, Opposed or Undirected, then Undirected is expected.
-                                    If cad44instance.areEqual(saSingleMissingConstraint(1), "Aligned") Or cad44instance.areEqual(saSingleMissingConstraint(1), "Opposed") Or cad44instance.areEqual(saSingleMissingConstraint(1), "Undirected") Then
+                                    If cad44instance.areEqual(saSingleAdditionalConstraint(1), "Aligned") Or cad44instance.areEqual(saSingleAdditionalConstraint(1), "Opposed") Or cad44instance.areEqual(saSingleAdditionalConstraint(1), "Undirected") Then
                                         sValue = cad44instance.GetText("Undirected", "Undirected", "", "", "")
-                                    ElseIf cad44instance.areEqual(saSingleAdditionalConstraint(1), "DoesNotMatter") Then
+                                    ElseIf cad44instance.areEqual(saSingleMissingConstraint(1), "DoesNotMatter") Then
                                         sValue = newConstraintUserControl.ValueModusLabel.Text
                                     Else
-                                        sValue = cad44instance.TranslateConstraintName(saSingleAdditionalConstraint(0), False)
+                                        sValue = cad44instance.TranslateConstraintName(saSingleMissingConstraint(0), False)
                                     End If
                                 End If
-                                If Not cad44instance.areEqual(newConstraintUserControl.ValueOffsetLabel.Text, saSingleAdditionalConstraint(2)) Then
+                                If Not cad44instance.areEqual(newConstraintUserControl.ValueOffsetLabel.Text, saSingleMissingConstraint(2)) Then
                                     newConstraintUserControl.ValueOffsetLabel.ForeColor = cad44instance.colStop
                                     newConstraintUserControl.ExpectedOffsetLabel.ForeColor = cad44instance.colGo
                                     newConstraintUserControl.ExpectedOffsetLabel.Visible = True
-                                    newConstraintUserControl.ExpectedOffsetLabel.Text = saSingleAdditionalConstraint(2)
+                                    newConstraintUserControl.ExpectedOffsetLabel.Text = saSingleMissingConstraint(2)
                                     iDifference += 1
                                 End If
                                 If Not cad44instance.areEqual(newConstraintUserControl.ValueModusLabel.Text, sValue) Then
@@ -304,35 +303,35 @@ Partial Public Class StandardAddInServer
                             ' An expected Flush keeps its offset in part 1, not part 2 as Mate
                             ' does.
                             Case "Flush"
-                                If Not cad44instance.areEqual(newConstraintUserControl.ValueOffsetLabel.Text, saSingleAdditionalConstraint(1)) Then
+                                If Not cad44instance.areEqual(newConstraintUserControl.ValueOffsetLabel.Text, saSingleMissingConstraint(1)) Then
                                     newConstraintUserControl.ValueOffsetLabel.ForeColor = cad44instance.colStop
                                     newConstraintUserControl.ExpectedOffsetLabel.ForeColor = cad44instance.colGo
                                     newConstraintUserControl.ExpectedOffsetLabel.Visible = True
-                                    newConstraintUserControl.ExpectedOffsetLabel.Text = saSingleAdditionalConstraint(1)
+                                    newConstraintUserControl.ExpectedOffsetLabel.Text = saSingleMissingConstraint(1)
                                     iDifference += 1
                                 End If
-                                If Not cad44instance.areEqual(newConstraintUserControl.ValueModusLabel.Text, cad44instance.TranslateConstraintName(saSingleAdditionalConstraint(0), False)) Then
+                                If Not cad44instance.areEqual(newConstraintUserControl.ValueModusLabel.Text, cad44instance.TranslateConstraintName(saSingleMissingConstraint(0), False)) Then
                                     newConstraintUserControl.ValueModusLabel.ForeColor = cad44instance.colStop
                                     newConstraintUserControl.ExpectedModusLabel.ForeColor = cad44instance.colGo
                                     newConstraintUserControl.ExpectedModusLabel.Visible = True
-                                    newConstraintUserControl.ExpectedModusLabel.Text = cad44instance.TranslateConstraintName(saSingleAdditionalConstraint(0), False)
+                                    newConstraintUserControl.ExpectedModusLabel.Text = cad44instance.TranslateConstraintName(saSingleMissingConstraint(0), False)
                                     iDifference += 1
                                 End If
 
                             Case "Angle"
-                                If Not cad44instance.areEqual(newConstraintUserControl.ValueOffsetLabel.Text, saSingleAdditionalConstraint(6)) Then
+                                If Not cad44instance.areEqual(newConstraintUserControl.ValueOffsetLabel.Text, saSingleMissingConstraint(6)) Then
                                     newConstraintUserControl.ValueOffsetLabel.ForeColor = cad44instance.colStop
                                     newConstraintUserControl.ExpectedOffsetLabel.ForeColor = cad44instance.colGo
                                     newConstraintUserControl.ExpectedOffsetLabel.Visible = True
-                                    newConstraintUserControl.ExpectedOffsetLabel.Text = saSingleAdditionalConstraint(6)
+                                    newConstraintUserControl.ExpectedOffsetLabel.Text = saSingleMissingConstraint(6)
                                     iDifference += 1
                                 End If
 
                                 ' The angle mode is decided from the expected descriptor, using
                                 ' the same rules that were applied to the actual one. Each branch
                                 ' compares only the flag part that defines that mode.
-                                If cad44instance.areEqual(saSingleAdditionalConstraint(1), "True") And cad44instance.isEmpty(saSingleAdditionalConstraint(5)) Then
-                                    If Not cad44instance.areEqual(saSingleMissingConstraint(1), saSingleAdditionalConstraint(1)) Then
+                                If cad44instance.areEqual(saSingleMissingConstraint(1), "True") And cad44instance.isEmpty(saSingleMissingConstraint(5)) Then
+                                    If Not cad44instance.areEqual(saSingleAdditionalConstraint(1), saSingleMissingConstraint(1)) Then
                                         newConstraintUserControl.ValueModusLabel.ForeColor = cad44instance.colStop
                                         newConstraintUserControl.ExpectedModusLabel.ForeColor = cad44instance.colGo
                                         newConstraintUserControl.ExpectedModusLabel.Visible = True
@@ -343,8 +342,8 @@ Partial Public Class StandardAddInServer
                                         bAngleHasDirection = True
                                         iDifference += 1
                                     End If
-                                ElseIf cad44instance.areEqual(saSingleAdditionalConstraint(2), "True") Then
-                                    If Not cad44instance.areEqual(saSingleMissingConstraint(2), saSingleAdditionalConstraint(2)) Then
+                                ElseIf cad44instance.areEqual(saSingleMissingConstraint(2), "True") Then
+                                    If Not cad44instance.areEqual(saSingleAdditionalConstraint(2), saSingleMissingConstraint(2)) Then
                                         newConstraintUserControl.ValueModusLabel.ForeColor = cad44instance.colStop
                                         newConstraintUserControl.ExpectedModusLabel.ForeColor = cad44instance.colGo
                                         newConstraintUserControl.ExpectedModusLabel.Visible = True
@@ -352,7 +351,7 @@ Partial Public Class StandardAddInServer
                                         iDifference += 1
                                     End If
                                 Else
-                                    If Not cad44instance.areEqual(saSingleMissingConstraint(5), saSingleAdditionalConstraint(5)) Then
+                                    If Not cad44instance.areEqual(saSingleAdditionalConstraint(5), saSingleMissingConstraint(5)) Then
                                         newConstraintUserControl.ValueModusLabel.ForeColor = cad44instance.colStop
                                         newConstraintUserControl.ExpectedModusLabel.ForeColor = cad44instance.colGo
                                         newConstraintUserControl.ExpectedModusLabel.Visible = True
@@ -362,7 +361,7 @@ Partial Public Class StandardAddInServer
                                         newConstraintUserControl.ValueSelection3Label.ForeColor = cad44instance.colStop
                                         newConstraintUserControl.ExpectedSelection3Label.ForeColor = cad44instance.colGo
                                         newConstraintUserControl.ExpectedSelection3Label.Visible = True
-                                        newConstraintUserControl.ExpectedSelection3Label.Text = cad44instance.PrettifyComponent(saSingleAdditionalConstraint(5), True, "", False)
+                                        newConstraintUserControl.ExpectedSelection3Label.Text = cad44instance.PrettifyComponent(saSingleMissingConstraint(5), True, "", False)
                                         iDifference += 1
                                     End If
                                 End If
@@ -370,30 +369,30 @@ Partial Public Class StandardAddInServer
                                 ' was read. If the actual angle has no explicit vector, it sees
                                 ' the designer text. The vector is compared here regardless of
                                 ' mode, so one vector difference can be counted twice.
-                                If Not cad44instance.areEqual(newConstraintUserControl.ValueSelection3Label.Text, cad44instance.PrettifyComponent(saSingleAdditionalConstraint(5), True, "", False)) Then
+                                If Not cad44instance.areEqual(newConstraintUserControl.ValueSelection3Label.Text, cad44instance.PrettifyComponent(saSingleMissingConstraint(5), True, "", False)) Then
                                     newConstraintUserControl.ValueSelection3Label.ForeColor = cad44instance.colStop
                                     newConstraintUserControl.ExpectedSelection3Label.ForeColor = cad44instance.colGo
                                     newConstraintUserControl.ExpectedSelection3Label.Visible = True
-                                    newConstraintUserControl.ExpectedSelection3Label.Text = cad44instance.PrettifyComponent(saSingleAdditionalConstraint(5), True, "", False)
+                                    newConstraintUserControl.ExpectedSelection3Label.Text = cad44instance.PrettifyComponent(saSingleMissingConstraint(5), True, "", False)
                                     iDifference += 1
                                 End If
                                 ' The actual vector is written only after the comparisons above,
                                 ' so that they ran against the earlier label text.
-                                newConstraintUserControl.ValueSelection3Label.Text = cad44instance.PrettifyComponent(saSingleMissingConstraint(5), True, "", True)
+                                newConstraintUserControl.ValueSelection3Label.Text = cad44instance.PrettifyComponent(saSingleAdditionalConstraint(5), True, "", True)
                             Case "Tangent"
-                                If Not cad44instance.areEqual(newConstraintUserControl.ValueOffsetLabel.Text, saSingleAdditionalConstraint(2)) Then
+                                If Not cad44instance.areEqual(newConstraintUserControl.ValueOffsetLabel.Text, saSingleMissingConstraint(2)) Then
                                     newConstraintUserControl.ValueOffsetLabel.ForeColor = cad44instance.colStop
                                     newConstraintUserControl.ExpectedOffsetLabel.ForeColor = cad44instance.colGo
                                     newConstraintUserControl.ExpectedOffsetLabel.Visible = True
-                                    newConstraintUserControl.ExpectedOffsetLabel.Text = saSingleAdditionalConstraint(2)
+                                    newConstraintUserControl.ExpectedOffsetLabel.Text = saSingleMissingConstraint(2)
                                     iDifference += 1
                                 End If
 
-                                If Not cad44instance.areEqual(saSingleMissingConstraint(1), saSingleAdditionalConstraint(1)) Then
+                                If Not cad44instance.areEqual(saSingleAdditionalConstraint(1), saSingleMissingConstraint(1)) Then
                                     newConstraintUserControl.ValueModusLabel.ForeColor = cad44instance.colStop
                                     newConstraintUserControl.ExpectedModusLabel.ForeColor = cad44instance.colGo
                                     newConstraintUserControl.ExpectedModusLabel.Visible = True
-                                    If cad44instance.areEqual(saSingleAdditionalConstraint(1), "True") Then
+                                    If cad44instance.areEqual(saSingleMissingConstraint(1), "True") Then
                                         newConstraintUserControl.ExpectedModusLabel.Text = cad44instance.GetText("Inside", "Innerhalb", "", "", "")
                                     Else
                                         newConstraintUserControl.ExpectedModusLabel.Text = cad44instance.GetText("Outside", "Außerhalb", "", "", "")
@@ -401,19 +400,19 @@ Partial Public Class StandardAddInServer
                                     iDifference += 1
                                 End If
                             Case "Insert"
-                                If Not cad44instance.areEqual(newConstraintUserControl.ValueOffsetLabel.Text, saSingleAdditionalConstraint(2)) Then
+                                If Not cad44instance.areEqual(newConstraintUserControl.ValueOffsetLabel.Text, saSingleMissingConstraint(2)) Then
                                     newConstraintUserControl.ValueOffsetLabel.ForeColor = cad44instance.colStop
                                     newConstraintUserControl.ExpectedOffsetLabel.ForeColor = cad44instance.colGo
                                     newConstraintUserControl.ExpectedOffsetLabel.Visible = True
-                                    newConstraintUserControl.ExpectedOffsetLabel.Text = saSingleAdditionalConstraint(2)
+                                    newConstraintUserControl.ExpectedOffsetLabel.Text = saSingleMissingConstraint(2)
                                     iDifference += 1
                                 End If
 
-                                If Not cad44instance.areEqual(saSingleMissingConstraint(1), saSingleAdditionalConstraint(1)) Then
+                                If Not cad44instance.areEqual(saSingleAdditionalConstraint(1), saSingleMissingConstraint(1)) Then
                                     newConstraintUserControl.ValueModusLabel.ForeColor = cad44instance.colStop
                                     newConstraintUserControl.ExpectedModusLabel.ForeColor = cad44instance.colGo
                                     newConstraintUserControl.ExpectedModusLabel.Visible = True
-                                    If cad44instance.areEqual(saSingleAdditionalConstraint(1), "True") Then
+                                    If cad44instance.areEqual(saSingleMissingConstraint(1), "True") Then
                                         newConstraintUserControl.ExpectedModusLabel.Text = cad44instance.GetText("Axis_Opposed", "Entgegengesetzt", "", "", "")
                                     Else
                                         newConstraintUserControl.ExpectedModusLabel.Text = cad44instance.GetText("Axis_Same_Direction", "Ausgerichtet", "", "", "")
@@ -424,15 +423,15 @@ Partial Public Class StandardAddInServer
                             ' set again from the actual descriptor and is never marked as a
                             ' difference.
                             Case "Symmetry"
-                                If Not cad44instance.areEqual(newConstraintUserControl.ValueSelection3Label.Text, cad44instance.PrettifyComponent(saSingleAdditionalConstraint(2), True, "", False)) Then
+                                If Not cad44instance.areEqual(newConstraintUserControl.ValueSelection3Label.Text, cad44instance.PrettifyComponent(saSingleMissingConstraint(2), True, "", False)) Then
                                     newConstraintUserControl.ValueSelection3Label.ForeColor = cad44instance.colStop
                                     newConstraintUserControl.ExpectedSelection3Label.ForeColor = cad44instance.colGo
                                     newConstraintUserControl.ExpectedSelection3Label.Visible = True
-                                    newConstraintUserControl.ExpectedSelection3Label.Text = cad44instance.PrettifyComponent(saSingleAdditionalConstraint(2), True, "", False)
+                                    newConstraintUserControl.ExpectedSelection3Label.Text = cad44instance.PrettifyComponent(saSingleMissingConstraint(2), True, "", False)
                                     iDifference += 1
                                 End If
 
-                                If cad44instance.areEqual(saSingleMissingConstraint(1), "True") Then
+                                If cad44instance.areEqual(saSingleAdditionalConstraint(1), "True") Then
                                     newConstraintUserControl.ValueModusLabel.Text = cad44instance.GetText("Normals_Opposed", "Entgegengesetzt", "", "", "")
                                 Else
                                     newConstraintUserControl.ValueModusLabel.Text = cad44instance.GetText("Normals_Same_Direction", "Ausgerichtet", "", "", "")
@@ -446,14 +445,14 @@ Partial Public Class StandardAddInServer
                 ' The max limit field is "True:value" or "False". The value part is read only when
                 ' the flag is "True".
                 Case 4
-                    Dim saSingleMissingConstraint() As String = sSingleAdditionalConstraint.Split(":")
-                    Dim saSingleAdditionalConstraint() As String = sSingleMissingConstraint.Split(":")
+                    Dim saSingleAdditionalConstraint() As String = sSingleAdditionalConstraint.Split(":")
+                    Dim saSingleMissingConstraint() As String = sSingleMissingConstraint.Split(":")
                     ' Limits and the offset-use flag are skipped once a directed expected angle
                     ' was found to differ. Otherwise they are compared as usual.
                     If Not bAngleHasDirection Then
-                        If cad44instance.areEqual(saSingleMissingConstraint(0), "True") Then
+                        If cad44instance.areEqual(saSingleAdditionalConstraint(0), "True") Then
                             newConstraintUserControl.ValueMaxCheckBox.Checked = True
-                            newConstraintUserControl.ValueMaxValueLabel.Text = saSingleMissingConstraint(1)
+                            newConstraintUserControl.ValueMaxValueLabel.Text = saSingleAdditionalConstraint(1)
                         Else
                             newConstraintUserControl.ValueMaxCheckBox.Checked = False
                             newConstraintUserControl.ValueMaxValueLabel.Visible = False
@@ -461,7 +460,7 @@ Partial Public Class StandardAddInServer
 
                         ' The limit is expected but the actual one is off, so the expected
                         ' checkbox and value are shown.
-                        If cad44instance.areEqual(saSingleAdditionalConstraint(0), "True") And cad44instance.areEqual(saSingleMissingConstraint(0), "False") Then
+                        If cad44instance.areEqual(saSingleMissingConstraint(0), "True") And cad44instance.areEqual(saSingleAdditionalConstraint(0), "False") Then
                             newConstraintUserControl.ValueMaxCheckBox.ForeColor = cad44instance.colStop
                             newConstraintUserControl.ValueMaxCheckBox.BackColor = cad44instance.colStop
                             newConstraintUserControl.ExpectedMaxCheckBox.ForeColor = cad44instance.colGo
@@ -470,9 +469,9 @@ Partial Public Class StandardAddInServer
                             newConstraintUserControl.ExpectedMaxCheckBox.Visible = True
                             newConstraintUserControl.ExpectedMaxValueLabel.ForeColor = cad44instance.colGo
                             newConstraintUserControl.ExpectedMaxValueLabel.Visible = True
-                            newConstraintUserControl.ExpectedMaxValueLabel.Text = saSingleAdditionalConstraint(1)
+                            newConstraintUserControl.ExpectedMaxValueLabel.Text = saSingleMissingConstraint(1)
                             iDifference += 1
-                        ElseIf cad44instance.areEqual(saSingleAdditionalConstraint(0), "False") And cad44instance.areEqual(saSingleMissingConstraint(0), "True") Then
+                        ElseIf cad44instance.areEqual(saSingleMissingConstraint(0), "False") And cad44instance.areEqual(saSingleAdditionalConstraint(0), "True") Then
                             newConstraintUserControl.ValueMaxCheckBox.ForeColor = cad44instance.colStop
                             newConstraintUserControl.ValueMaxCheckBox.BackColor = cad44instance.colStop
                             newConstraintUserControl.ValueMaxValueLabel.ForeColor = cad44instance.colStop
@@ -481,24 +480,24 @@ Partial Public Class StandardAddInServer
                             newConstraintUserControl.ExpectedMaxCheckBox.Checked = False
                             newConstraintUserControl.ExpectedMaxCheckBox.Visible = True
                             iDifference += 1
-                        ElseIf cad44instance.areEqual(saSingleAdditionalConstraint(0), "True") And cad44instance.areEqual(saSingleMissingConstraint(0), "True") Then
-                            If Not cad44instance.areEqual(saSingleMissingConstraint(1), saSingleAdditionalConstraint(1)) Then
+                        ElseIf cad44instance.areEqual(saSingleMissingConstraint(0), "True") And cad44instance.areEqual(saSingleAdditionalConstraint(0), "True") Then
+                            If Not cad44instance.areEqual(saSingleAdditionalConstraint(1), saSingleMissingConstraint(1)) Then
                                 newConstraintUserControl.ValueMaxValueLabel.ForeColor = cad44instance.colStop
                                 newConstraintUserControl.ExpectedMaxValueLabel.ForeColor = cad44instance.colGo
                                 newConstraintUserControl.ExpectedMaxValueLabel.Visible = True
-                                newConstraintUserControl.ExpectedMaxValueLabel.Text = saSingleAdditionalConstraint(1)
+                                newConstraintUserControl.ExpectedMaxValueLabel.Text = saSingleMissingConstraint(1)
                                 iDifference += 1
                             End If
                         End If
 
                     End If
                 Case 5
-                    ' The min limit uses the same "True:value" layout and swapped array names as
+                    ' The min limit uses the same "True:value" layout and the same array names as
                     ' the max limit.
-                    Dim saSingleMissingConstraint() As String = sSingleAdditionalConstraint.Split(":")
-                    Dim saSingleAdditionalConstraint() As String = sSingleMissingConstraint.Split(":")
+                    Dim saSingleAdditionalConstraint() As String = sSingleAdditionalConstraint.Split(":")
+                    Dim saSingleMissingConstraint() As String = sSingleMissingConstraint.Split(":")
                     If Not bAngleHasDirection Then
-                        If cad44instance.areEqual(saSingleAdditionalConstraint(0), "True") And cad44instance.areEqual(saSingleMissingConstraint(0), "False") Then
+                        If cad44instance.areEqual(saSingleMissingConstraint(0), "True") And cad44instance.areEqual(saSingleAdditionalConstraint(0), "False") Then
                             newConstraintUserControl.ValueMinCheckBox.ForeColor = cad44instance.colStop
                             newConstraintUserControl.ValueMinCheckBox.BackColor = cad44instance.colStop
                             newConstraintUserControl.ExpectedMinCheckBox.ForeColor = cad44instance.colGo
@@ -507,9 +506,9 @@ Partial Public Class StandardAddInServer
                             newConstraintUserControl.ExpectedMinCheckBox.Visible = True
                             newConstraintUserControl.ExpectedMinValueLabel.ForeColor = cad44instance.colGo
                             newConstraintUserControl.ExpectedMinValueLabel.Visible = True
-                            newConstraintUserControl.ExpectedMinValueLabel.Text = saSingleAdditionalConstraint(1)
+                            newConstraintUserControl.ExpectedMinValueLabel.Text = saSingleMissingConstraint(1)
                             iDifference += 1
-                        ElseIf cad44instance.areEqual(saSingleAdditionalConstraint(0), "False") And cad44instance.areEqual(saSingleMissingConstraint(0), "True") Then
+                        ElseIf cad44instance.areEqual(saSingleMissingConstraint(0), "False") And cad44instance.areEqual(saSingleAdditionalConstraint(0), "True") Then
                             newConstraintUserControl.ValueMinCheckBox.ForeColor = cad44instance.colStop
                             newConstraintUserControl.ValueMinCheckBox.BackColor = cad44instance.colStop
                             newConstraintUserControl.ValueMinValueLabel.ForeColor = cad44instance.colStop
@@ -518,12 +517,12 @@ Partial Public Class StandardAddInServer
                             newConstraintUserControl.ExpectedMinCheckBox.Checked = False
                             newConstraintUserControl.ExpectedMinCheckBox.Visible = True
                             iDifference += 1
-                        ElseIf cad44instance.areEqual(saSingleAdditionalConstraint(0), "True") And cad44instance.areEqual(saSingleMissingConstraint(0), "True") Then
-                            If Not cad44instance.areEqual(saSingleMissingConstraint(1), saSingleAdditionalConstraint(1)) Then
+                        ElseIf cad44instance.areEqual(saSingleMissingConstraint(0), "True") And cad44instance.areEqual(saSingleAdditionalConstraint(0), "True") Then
+                            If Not cad44instance.areEqual(saSingleAdditionalConstraint(1), saSingleMissingConstraint(1)) Then
                                 newConstraintUserControl.ValueMinValueLabel.ForeColor = cad44instance.colStop
                                 newConstraintUserControl.ExpectedMinValueLabel.ForeColor = cad44instance.colGo
                                 newConstraintUserControl.ExpectedMinValueLabel.Visible = True
-                                newConstraintUserControl.ExpectedMinValueLabel.Text = saSingleAdditionalConstraint(1)
+                                newConstraintUserControl.ExpectedMinValueLabel.Text = saSingleMissingConstraint(1)
                                 iDifference += 1
                             End If
                         End If
@@ -531,9 +530,9 @@ Partial Public Class StandardAddInServer
                         ' Unlike the max limit, the actual state is written after the comparison.
                         ' The comparison uses only the arrays, so the order does not change the
                         ' result.
-                        If cad44instance.areEqual(saSingleMissingConstraint(0), "True") Then
+                        If cad44instance.areEqual(saSingleAdditionalConstraint(0), "True") Then
                             newConstraintUserControl.ValueMinCheckBox.Checked = True
-                            newConstraintUserControl.ValueMinValueLabel.Text = saSingleMissingConstraint(1)
+                            newConstraintUserControl.ValueMinValueLabel.Text = saSingleAdditionalConstraint(1)
                         Else
                             newConstraintUserControl.ValueMinCheckBox.Checked = False
                             newConstraintUserControl.ValueMinValueLabel.Visible = False
