@@ -507,8 +507,8 @@ Partial Public Class StandardAddInServer
             Dim facetVertCounts() As Integer
             Dim minPt As Point
             Dim maxPt As Point
-            Dim bmin As Double
-            Dim bmax As Double
+            Dim nodeX As Double
+            Dim nodeY As Double
             nodePositions = New Double() {}
             normalVectors = New Double() {}
             facetVertCounts = New Integer() {}
@@ -545,18 +545,17 @@ Partial Public Class StandardAddInServer
             minPt = g.CreatePoint(nodePositions(0), nodePositions(1), nodePositions(2))
             maxPt = g.CreatePoint(nodePositions(0), nodePositions(1), nodePositions(2))
             For i As Integer = 1 To nodeCount - 1
-                ' Node i holds its X, Y and Z at i*3, i*3+1 and i*3+2. Here bmin, bmax and cmin
-                ' are those three coordinates, not a minimum and maximum.
-                bmin = nodePositions(i * 3)
-                bmax = nodePositions(i * 3 + 1)
-                Dim cmin As Double
-                cmin = nodePositions(i * 3 + 2)
-                If bmin < minPt.X Then minPt.X = bmin
-                If bmax < minPt.Y Then minPt.Y = bmax
-                If cmin < minPt.Z Then minPt.Z = cmin
-                If bmin > maxPt.X Then maxPt.X = bmin
-                If bmax > maxPt.Y Then maxPt.Y = bmax
-                If cmin > maxPt.Z Then maxPt.Z = cmin
+                ' Node i holds its X, Y and Z at i*3, i*3+1 and i*3+2.
+                nodeX = nodePositions(i * 3)
+                nodeY = nodePositions(i * 3 + 1)
+                Dim nodeZ As Double
+                nodeZ = nodePositions(i * 3 + 2)
+                If nodeX < minPt.X Then minPt.X = nodeX
+                If nodeY < minPt.Y Then minPt.Y = nodeY
+                If nodeZ < minPt.Z Then minPt.Z = nodeZ
+                If nodeX > maxPt.X Then maxPt.X = nodeX
+                If nodeY > maxPt.Y Then maxPt.Y = nodeY
+                If nodeZ > maxPt.Z Then maxPt.Z = nodeZ
             Next
             Dim oBox As Box
             oBox = g.CreateBox()
