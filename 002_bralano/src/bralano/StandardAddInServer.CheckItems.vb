@@ -263,14 +263,14 @@ EndConstraints:
 
                 Dim oComponents As ComponentOccurrences
                 Dim oAsmDoc As AssemblyDocument
-                Dim oUnkDoc As PartDocument
+                Dim oPartDoc As PartDocument
 
                 If poDocument.DocumentType = DocumentTypeEnum.kAssemblyDocumentObject Then
                     oAsmDoc = poDocument
                     oComponents = oAsmDoc.ComponentDefinition.Occurrences
                 Else
-                    oUnkDoc = poDocument
-                    oComponents = oUnkDoc.ComponentDefinition.Occurrences
+                    oPartDoc = poDocument
+                    oComponents = oPartDoc.ComponentDefinition.Occurrences
                 End If
 
                 iCount = oComponents.Count
@@ -327,12 +327,12 @@ EndConstraints:
                         iCountWelds = oWelds.Count
                     End If
                 Else
-                    Dim oUnkDoc As PartDocument = poDocument
-                    oUCS = oUnkDoc.ComponentDefinition.UserCoordinateSystems
-                    oWPoints = oUnkDoc.ComponentDefinition.WorkPoints
-                    oAxes = oUnkDoc.ComponentDefinition.WorkAxes
-                    oPlanes = oUnkDoc.ComponentDefinition.WorkPlanes
-                    oFeatures = oUnkDoc.ComponentDefinition.Features
+                    Dim oPartDoc As PartDocument = poDocument
+                    oUCS = oPartDoc.ComponentDefinition.UserCoordinateSystems
+                    oWPoints = oPartDoc.ComponentDefinition.WorkPoints
+                    oAxes = oPartDoc.ComponentDefinition.WorkAxes
+                    oPlanes = oPartDoc.ComponentDefinition.WorkPlanes
+                    oFeatures = oPartDoc.ComponentDefinition.Features
                     iCountFullItems = oFeatures.Count
                 End If
 
@@ -1034,9 +1034,9 @@ EndConstraints:
 
 
         For iCount = 0 To iResAdditionalItems - 1
-            Dim astrExpItem() As String
+            Dim astrFoundItem() As String
 
-            astrExpItem = astrFound(iCount).Split(";"c)
+            astrFoundItem = astrFound(iCount).Split(";"c)
 
             'Redfine the index so that astrMatchArrayIndex is initialised to count = itself
             For iRefIndex = 0 To aiMatchArrayIndex.GetUpperBound(0)
@@ -1057,22 +1057,22 @@ EndConstraints:
 
                 astrTargetItem = astrExpected(iRefIndex).Split(";"c)
 
-                Dim iMinSplitIndex As Integer = Math.Min(astrTargetItem.GetUpperBound(0), astrExpItem.GetUpperBound(0))
+                Dim iMinSplitIndex As Integer = Math.Min(astrTargetItem.GetUpperBound(0), astrFoundItem.GetUpperBound(0))
                 For iIndex = 0 To iMinSplitIndex
 
-                    If Not cad44instance.areEqual(astrTargetItem(iIndex), astrExpItem(iIndex)) Then
+                    If Not cad44instance.areEqual(astrTargetItem(iIndex), astrFoundItem(iIndex)) Then
 
 
                         iScore = iScore + ciScoringIncrement
                     End If
                 Next
-                If astrExpItem.GetUpperBound(0) < astrTargetItem.GetUpperBound(0) Then
+                If astrFoundItem.GetUpperBound(0) < astrTargetItem.GetUpperBound(0) Then
                     For iIndex = iMinSplitIndex + 1 To astrTargetItem.GetUpperBound(0)
                         If Not cad44instance.isEmpty(astrTargetItem(iIndex)) Then iScore = iScore + ciScoringIncrement
                     Next
-                ElseIf astrExpItem.GetUpperBound(0) > astrTargetItem.GetUpperBound(0) Then
-                    For iIndex = iMinSplitIndex + 1 To astrExpItem.GetUpperBound(0)
-                        If Not cad44instance.isEmpty(astrExpItem(iIndex)) Then iScore = iScore + ciScoringIncrement
+                ElseIf astrFoundItem.GetUpperBound(0) > astrTargetItem.GetUpperBound(0) Then
+                    For iIndex = iMinSplitIndex + 1 To astrFoundItem.GetUpperBound(0)
+                        If Not cad44instance.isEmpty(astrFoundItem(iIndex)) Then iScore = iScore + ciScoringIncrement
                     Next
                 End If
 
@@ -1084,17 +1084,17 @@ EndConstraints:
 
                     ' For constraints, fields 2 and 1 and then the name are adjusted by
                     ' Levenshtein thresholds, so both identifiers need at least three fields.
-                    iScore = LevenshteinThresholdScoring(astrTargetItem(2), astrExpItem(2), iScore, ciScoringOneItemEqual, ciScoringIncrement)
-                    iScore = LevenshteinThresholdScoring(astrTargetItem(1), astrExpItem(1), iScore, ciScoringOneItemEqual, ciScoringIncrement)
+                    iScore = LevenshteinThresholdScoring(astrTargetItem(2), astrFoundItem(2), iScore, ciScoringOneItemEqual, ciScoringIncrement)
+                    iScore = LevenshteinThresholdScoring(astrTargetItem(1), astrFoundItem(1), iScore, ciScoringOneItemEqual, ciScoringIncrement)
 
                     'Just the name is different for constraints, but if name is equal, do not care!
                     cad44instance.sDebugPlace = "Handling of constraint name"
                     cad44instance.DebugMsgBox(cad44instance.sDebugPlace, 3)
 
-                    iScore = LevenshteinThresholdScoring(astrTargetItem(0), astrExpItem(0), iScore, ciScoringNameOfConstraint, ciScoringIncrement)
+                    iScore = LevenshteinThresholdScoring(astrTargetItem(0), astrFoundItem(0), iScore, ciScoringNameOfConstraint, ciScoringIncrement)
                 Else
 
-                    iScore = LevenshteinThresholdScoring(astrTargetItem(0), astrExpItem(0), iScore, ciScoringOnlyItemEqual, ciScoringIncrement)
+                    iScore = LevenshteinThresholdScoring(astrTargetItem(0), astrFoundItem(0), iScore, ciScoringOnlyItemEqual, ciScoringIncrement)
                 End If
 
                 aiMatchArray(iRefIndex) = iScore
