@@ -438,9 +438,9 @@ Partial Public Class StandardAddInServer
                     ' concatenated directly, so it must end in a backslash. For example,
                     ' "C:\Kurs\" and ".\Content Center Files" give "C:\Kurs\Content Center Files\"
                     ' after the trailing backslash is added.
-                    Dim Next_ContentCenterPath As String = sApplicationOptionPath & cad44instance.sContentCenterPath.Replace(".\", "")
-                    If Not Next_ContentCenterPath.EndsWith("\") Then Next_ContentCenterPath &= "\"
-                    If Not cad44instance.areEqual(Next_ContentCenterPath.ToLower, m_inventorApplication.DesignProjectManager.ActiveDesignProject.ContentCenterPath.ToLower) Then
+                    Dim sExpectedContentCenterPath As String = sApplicationOptionPath & cad44instance.sContentCenterPath.Replace(".\", "")
+                    If Not sExpectedContentCenterPath.EndsWith("\") Then sExpectedContentCenterPath &= "\"
+                    If Not cad44instance.areEqual(sExpectedContentCenterPath.ToLower, m_inventorApplication.DesignProjectManager.ActiveDesignProject.ContentCenterPath.ToLower) Then
                         bActualProjectOK = False
                         bExtendedProjectChecksPassed = False
                         iTest = cad44instance.CAD44MessageBox(cad44instance.GetText("Wrong_ContenCenter_Path", "Der Pfad für die Speicherung von Dateien aus dem ContentCenter wurde im Projekt nicht richtig eingestellt.", "", "", ""), 0, 0, "center", "center", 0, 0, "block", 1, "", "", "", -1, "")
@@ -478,22 +478,22 @@ Partial Public Class StandardAddInServer
         ' Writes Partner<number>.ini into the Service44 folder of the workspace, creating the
         ' folder if needed.
         If cad44instance.isOtherPartnerPossible(sActualProject) Then
-            Dim _CPartner As String = CStr(cad44instance.OtherPartner(sActualProject))
-            Dim _CPartnerPath As String = sApplicationOptionPath & "Service44" & "\"
-            If Not My.Computer.FileSystem.DirectoryExists(_CPartnerPath) Then My.Computer.FileSystem.CreateDirectory(_CPartnerPath)
-            Dim _FileINI As String = _CPartnerPath & "Partner" & _CPartner & ".ini"
-            cad44instance.INI_WriteValue("Partner", "Partner", cad44instance.CourseID("", "", "", "", ""), _FileINI)
-            cad44instance.INI_WriteValue("Partner", "PartnerNumber", _CPartner, _FileINI)
-            cad44instance.INI_WriteValue("Partner", "Vorname", cad44instance.sFirstName, _FileINI)
+            Dim sPartnerNumber As String = CStr(cad44instance.OtherPartner(sActualProject))
+            Dim sServicePath As String = sApplicationOptionPath & "Service44" & "\"
+            If Not My.Computer.FileSystem.DirectoryExists(sServicePath) Then My.Computer.FileSystem.CreateDirectory(sServicePath)
+            Dim sPartnerFile As String = sServicePath & "Partner" & sPartnerNumber & ".ini"
+            cad44instance.INI_WriteValue("Partner", "Partner", cad44instance.CourseID("", "", "", "", ""), sPartnerFile)
+            cad44instance.INI_WriteValue("Partner", "PartnerNumber", sPartnerNumber, sPartnerFile)
+            cad44instance.INI_WriteValue("Partner", "Vorname", cad44instance.sFirstName, sPartnerFile)
             '15.04.13 added
-            Dim _FileINIGroup As String = _CPartnerPath & "Group.ini"
+            Dim sGroupFile As String = sServicePath & "Group.ini"
             ' The first member who writes Group.ini fixes the Inventor version for the group.
             ' Later members with another version are only warned, and the file is not changed.
-            Dim _CAD44Value As String = cad44instance.INI_ReadValue("Group", "GroupInventorVersion", "", _FileINIGroup)
-            If cad44instance.isEmpty(_CAD44Value) Then
-                cad44instance.INI_WriteValue("Group", "GroupInventorVersion", m_inventorApplication.SoftwareVersion.DisplayVersion, _FileINIGroup)
+            Dim sGroupInventorVersion As String = cad44instance.INI_ReadValue("Group", "GroupInventorVersion", "", sGroupFile)
+            If cad44instance.isEmpty(sGroupInventorVersion) Then
+                cad44instance.INI_WriteValue("Group", "GroupInventorVersion", m_inventorApplication.SoftwareVersion.DisplayVersion, sGroupFile)
             Else
-                If Not cad44instance.areEqual(_CAD44Value, m_inventorApplication.SoftwareVersion.DisplayVersion) Then
+                If Not cad44instance.areEqual(sGroupInventorVersion, m_inventorApplication.SoftwareVersion.DisplayVersion) Then
                     cad44instance.CAD44MessageBox(cad44instance.GetText("Group_Not_Using_Same_Inventor_Version",
                                    "Nicht alle Mitglieder der Gruppe verwenden die gleiche Inventor-Version" & vbCrLf & vbCrLf &
                                    "Dies ist für eine Durchführung des ALTEREL-Kurses nicht möglich.", "", "", ""), 0, 0, "center", "center", 0, 0, "center", 0, "", "", "", -1, "")
