@@ -164,7 +164,7 @@ Partial Public Class StandardAddInServer
         ' The tolerance is 1% of dSignificantVariation, e.g. 0.5 gives 0.005.
         Dim SmallTolerance As Double = cad44instance.dSignificantVariation * 0.01   ' 1 percent
 
-        Dim TypeSurfBody As Inventor.SurfaceBody
+        Dim oSurfBody As Inventor.SurfaceBody
         ' To manually create a transient box object, we'll need a TransientGeometry object
         Dim transGeom As Inventor.TransientGeometry = m_inventorApplication.TransientGeometry
 
@@ -177,8 +177,8 @@ Partial Public Class StandardAddInServer
             Exit Function
         End If
 
-        TypeSurfBody = poComponentDefinition.SurfaceBodies.Item(1)
-        oBox = CalculateTightBoundingBox(TypeSurfBody, SmallTolerance)
+        oSurfBody = poComponentDefinition.SurfaceBodies.Item(1)
+        oBox = CalculateTightBoundingBox(oSurfBody, SmallTolerance)
 
         Dim oTempBox As Inventor.Box
         Dim MinPoint As Inventor.Point
@@ -191,8 +191,8 @@ Partial Public Class StandardAddInServer
             MinPoint = oBox.MinPoint
             MaxPoint = oBox.MaxPoint
 
-            TypeSurfBody = poComponentDefinition.SurfaceBodies.Item(nBodyIndic)
-            oTempBox = CalculateTightBoundingBox(TypeSurfBody, SmallTolerance)
+            oSurfBody = poComponentDefinition.SurfaceBodies.Item(nBodyIndic)
+            oTempBox = CalculateTightBoundingBox(oSurfBody, SmallTolerance)
 
             If oTempBox.MinPoint.X < MinPoint.X Then
                 MinPoint.X = oTempBox.MinPoint.X
