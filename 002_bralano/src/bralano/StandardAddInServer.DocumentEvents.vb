@@ -361,15 +361,15 @@ Partial Public Class StandardAddInServer
                     ' is how far one property write advances RecentChanges. For example, 5 before
                     ' and 6 after gives a step of 1, and Startzahl then stores the count as it
                     ' will be once the write has landed.
-                    Dim SetRevision As Integer = CInt(DocumentObject.RecentChanges)
-                    oALTEREL4PropSet("Startzahl").Value = CInt(DocumentObject.RecentChanges) + cad44instance.iInventorSetPropertySteps
-                    cad44instance.iInventorSetPropertySteps = CInt(DocumentObject.RecentChanges) - SetRevision
+                    Dim SetRevision As Integer = DocumentObject.RecentChanges
+                    oALTEREL4PropSet("Startzahl").Value = DocumentObject.RecentChanges + cad44instance.iInventorSetPropertySteps
+                    cad44instance.iInventorSetPropertySteps = DocumentObject.RecentChanges - SetRevision
                 End If
                 cad44instance.sDebugPlace = "iInventorSetPropertySteps set"
                 ' The offset makes Startzahl match RecentChanges after this write itself bumps the
                 ' counter. With RecentChanges 6 and a step of 1, Startzahl becomes 7, so an
                 ' unchanged file still compares equal.
-                oALTEREL4PropSet("Startzahl").Value = CInt(DocumentObject.RecentChanges) + cad44instance.iInventorSetPropertySteps
+                oALTEREL4PropSet("Startzahl").Value = DocumentObject.RecentChanges + cad44instance.iInventorSetPropertySteps
 
             Catch ex As Exception
                 cad44instance.ExecptionMesageBox(ex.ToString(), "3")
@@ -377,7 +377,7 @@ Partial Public Class StandardAddInServer
             Dim sText As String = "Projektname " + m_inventorApplication.DesignProjectManager.ActiveDesignProject.Name + vbNewLine
             If bALTEREL Then
                 Try
-                    sText = sText & "Änderungen " & CInt(m_inventorApplication.ActiveDocument.RecentChanges) & vbNewLine
+                    sText = sText & "Änderungen " & m_inventorApplication.ActiveDocument.RecentChanges & vbNewLine
                 Catch ex As Exception
                     sText = sText & "Änderungen keine" & vbNewLine
                 End Try
@@ -512,21 +512,21 @@ Partial Public Class StandardAddInServer
             Else
                 'File was newly created, startzahl is empty
                 If cad44instance.iInventorSetPropertySteps = -1 Then
-                    Dim SetRevision = CInt(DocumentObject.RecentChanges)
-                    oALTEREL4PropSet.Item("Startzahl").Value = CInt(DocumentObject.RecentChanges) + cad44instance.iInventorSetPropertySteps
-                    cad44instance.iInventorSetPropertySteps = CInt(DocumentObject.RecentChanges) - SetRevision
+                    Dim SetRevision = DocumentObject.RecentChanges
+                    oALTEREL4PropSet.Item("Startzahl").Value = DocumentObject.RecentChanges + cad44instance.iInventorSetPropertySteps
+                    cad44instance.iInventorSetPropertySteps = DocumentObject.RecentChanges - SetRevision
                 End If
                 'Vault imports sometimes redo the save file sequence. DocumentObject.RecentChanges than would return 0 => The saves of the file would loose property odiffferences and then not detect any save of the file 
-                oALTEREL4PropSet.Item("Startzahl").Value = CInt(DocumentObject.RecentChanges) + cad44instance.iInventorSetPropertySteps
+                oALTEREL4PropSet.Item("Startzahl").Value = DocumentObject.RecentChanges + cad44instance.iInventorSetPropertySteps
             End If
 
             Try
                 If cad44instance.bRecordingData Then
 
                     If cad44instance.iInventorSetPropertySteps = -1 Then
-                        Dim SetRevision = CInt(DocumentObject.RecentChanges)
-                        oALTEREL4PropSet.Item("Startzahl").Value = CInt(DocumentObject.RecentChanges) + cad44instance.iInventorSetPropertySteps
-                        cad44instance.iInventorSetPropertySteps = CInt(DocumentObject.RecentChanges) - SetRevision
+                        Dim SetRevision = DocumentObject.RecentChanges
+                        oALTEREL4PropSet.Item("Startzahl").Value = DocumentObject.RecentChanges + cad44instance.iInventorSetPropertySteps
+                        cad44instance.iInventorSetPropertySteps = DocumentObject.RecentChanges - SetRevision
                     End If
 
                     ' Startzeit is positive only when recording was on when the file was created,
@@ -535,7 +535,7 @@ Partial Public Class StandardAddInServer
                     If oALTEREL4PropSet.Item("Startzeit").Value > 0 Then
                         Dim iStartTime As Integer = Math.Round(((DateTime.UtcNow - New DateTime(1970, 1, 1, 0, 0, 0)).TotalSeconds))
                         oALTEREL4PropSet.Item("Startzeit").Value = iStartTime
-                        oALTEREL4PropSet.Item("Startzahl").Value = (CInt(DocumentObject.RecentChanges) + cad44instance.iInventorSetPropertySteps).ToString()
+                        oALTEREL4PropSet.Item("Startzahl").Value = (DocumentObject.RecentChanges + cad44instance.iInventorSetPropertySteps).ToString()
                     End If
 
                 End If

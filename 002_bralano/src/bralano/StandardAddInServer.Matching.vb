@@ -244,7 +244,7 @@ Namespace bralano
 
 		'Find UCS-constraint which got a nonmatching first constraint.
 		' Means all other parts have been found as match.
-		if cInt(piFounditems) < pasExpectedData.GetUpperBound(0)+1 then
+		if piFounditems < pasExpectedData.GetUpperBound(0)+1 then
 			'UCS-constraint lead to 3 constraint on the same values, only of 3 of Inventor is an UCS constraint.
 			for iExpect as integer = 0 to pasExpectedData.GetUpperBound(0) -2
 				If Not cad44instance.isEmpty(pasExpectedData(iExpect)) Then

@@ -478,7 +478,7 @@ Partial Public Class StandardAddInServer
         ' Writes Partner<number>.ini into the Service44 folder of the workspace, creating the
         ' folder if needed.
         If cad44instance.isOtherPartnerPossible(sActualProject) Then
-            Dim sPartnerNumber As String = CStr(cad44instance.OtherPartner(sActualProject))
+            Dim sPartnerNumber As String = cad44instance.OtherPartner(sActualProject)
             Dim sServicePath As String = sApplicationOptionPath & "Service44" & "\"
             If Not My.Computer.FileSystem.DirectoryExists(sServicePath) Then My.Computer.FileSystem.CreateDirectory(sServicePath)
             Dim sPartnerFile As String = sServicePath & "Partner" & sPartnerNumber & ".ini"

@@ -145,11 +145,11 @@ Partial Public Class StandardAddInServer
         '***Skizzen 
         If poDocument.DocumentType = DocumentTypeEnum.kAssemblyDocumentObject Then
             Dim oAsDoc As AssemblyDocument = poDocument
-            oDoc = CType(oAsDoc, Object)      ' variable needed in case of Part File. Is crashing otherwise
+            oDoc = oAsDoc      ' variable needed in case of Part File. Is crashing otherwise
             oSketches = oAsDoc.ComponentDefinition.Sketches
         Else
             Dim oPartDoc As PartDocument = poDocument
-            oDoc = CType(oPartDoc, Object)
+            oDoc = oPartDoc
             oSketches = oPartDoc.ComponentDefinition.Sketches
         End If
         sErrorMessage = ""
