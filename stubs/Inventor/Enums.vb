@@ -159,7 +159,7 @@ Namespace Global.Inventor
         kTransientDesignViewType = 57348
     End Enum
 
-    ' Only imported by the code (ALTEREL.5.vb); the members are placeholders (*).
+    ' Only imported by the code (ALTEREL.ConstraintIdentifier.vb); the members are placeholders (*).
     Public Enum MessageBoxButtonsEnum
         kOKOnlyButtons = 0
     End Enum

@@ -5,7 +5,7 @@
  * GetPrivateProfileSectionNamesA. Built as libkernel32.so by kernel32.targets; ALTEREL.dll.config
  * maps kernel32.dll to it under Mono.
  *
- * Behaviour, as the Windows functions and ALTEREL's callers (ALTEREL.2.vb) have it:
+ * Behaviour, as the Windows functions and ALTEREL's callers (ALTEREL.IniAndReporting.vb) have it:
  * - Lines "[section]" and "key=value"; section and key names are compared without case (ASCII),
  *   names and values are trimmed of blanks and tabs, lines starting with ';' and lines before the
  *   first section are ignored; the first matching section and key count. A UTF-8 byte order
