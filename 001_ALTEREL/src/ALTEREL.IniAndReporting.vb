@@ -242,16 +242,16 @@ Partial Public Class ALTEREL
     End Function
 #End Region
 #Region "Reporting-Functions"
-    Public Function StgringsRight(psString As String, piLength As Integer) As String
+    Public Function StringsRight(psString As String, piLength As Integer) As String
         Return Right(psString, piLength)
     End Function
-    Public Function StgringsLeft(psString As String, piLength As Integer) As String
+    Public Function StringsLeft(psString As String, piLength As Integer) As String
         Return Left(psString, piLength)
     End Function
-    Public Function StgringsMid(psString As String, piStart As Integer) As String
+    Public Function StringsMid(psString As String, piStart As Integer) As String
         Return Mid(psString, piStart)
     End Function
-    Public Function StgringsMid(psString As String, piStart As Integer, piLength As Integer) As String
+    Public Function StringsMid(psString As String, piStart As Integer, piLength As Integer) As String
         Return Mid(psString, piStart, piLength)
     End Function
     Public Function CourseID(Optional psClassID As String = "", Optional psGroupID As String = "", Optional psMemberID As String = "", Optional psCourse As String = "", Optional psUseClass As String = "") As String
