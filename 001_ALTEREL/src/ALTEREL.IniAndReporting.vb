@@ -441,11 +441,11 @@ Partial Public Class ALTEREL
     Public Function TransferReportingFile(psSubjectComment As String, Optional psCertificates As String = "")
         Dim bOK As Boolean = True
         Select Case iReportTransferMode
-            Case 3
+            Case ciReportTransferModeStandardMailer
                 GenerateMailReportingFile(psSubjectComment, translateMailer(csCommReportTransfer), psCertificates)
-            Case 4
+            Case ciReportTransferModeCAD44Mailer
                 GenerateMailReportingFile(psSubjectComment, translateMailer(csCommReportTransfer), psCertificates)
-            Case 5
+            Case ciReportTransferModeUpload
                 If sReportingFile IsNot Nothing Then
                     If isNotEmpty(sReportingFile) Then
                         bOK = FileUpload(sReportingFile, My.Computer.FileSystem.GetFileInfo(sReportingFile).Name, csCommReportTransfer, "", "")

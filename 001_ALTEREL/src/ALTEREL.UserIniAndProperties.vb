@@ -191,7 +191,7 @@ Partial Public Class ALTEREL
         ' Nothing is turned into "", so the FileExists and EndsWith calls below always get a
         ' string.
         If sTrainerIniFile Is Nothing Then sTrainerIniFile = ""
-        bWriteToGroupFile = iReportTransferMode = 2
+        bWriteToGroupFile = iReportTransferMode = ciReportTransferModeGroupINI
         ' Placeholders are expanded before the existence checks and before the reporting file is
         ' chosen.
         sGroupIniFile = ReplaceUserPlaceholders(sGroupIniFile)
