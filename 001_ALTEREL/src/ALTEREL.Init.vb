@@ -96,10 +96,10 @@ Partial Public Class ALTEREL
 
         iAdminMode = CInt(INI_ReadValueEnvironment("Umgebung", "AdminMode", "0", psUseINIFIle))
         iAdminModeDefaultDuration = CInt(INI_ReadValueEnvironment("Umgebung", "AdminModeDefaultDuration", CStr(5), psUseINIFIle))
-        iTutorRequestMode = CInt(INI_ReadValueEnvironment("Umgebung", "TutorRequestMode", "0", psUseINIFIle))
-        iTutorConnectMode = CInt(INI_ReadValueEnvironment("Umgebung", "TutorConnectMode", "0", psUseINIFIle))
-        iReportTransferMode = CInt(INI_ReadValueEnvironment("Umgebung", "ReportTransferMode", "0", psUseINIFIle))
-        iStartupCommunicationMode = CInt(INI_ReadValueEnvironment("Umgebung", "StartupCommunicationMode", "0", psUseINIFIle))
+        iTutorRequestMode = CInt(INI_ReadValueEnvironment("Umgebung", "TutorRequestMode", csTutorRequestMode, psUseINIFIle))
+        iTutorConnectMode = CInt(INI_ReadValueEnvironment("Umgebung", "TutorConnectMode", csTutorConnectMode, psUseINIFIle))
+        iReportTransferMode = CInt(INI_ReadValueEnvironment("Umgebung", "ReportTransferMode", csReportTransferMode, psUseINIFIle))
+        iStartupCommunicationMode = CInt(INI_ReadValueEnvironment("Umgebung", "StartupCommunicationMode", csStartupCommunicationMode, psUseINIFIle))
 
         bOpenViewer = CBool(INI_ReadBoolValueEnvironment("Umgebung", "OpenViewer", "N", psUseINIFIle))
 
@@ -229,10 +229,10 @@ Partial Public Class ALTEREL
 
         bOpen2ExplorersCheck = INI_ReadBoolValue("Arbeitsplatz", "Open2ExplorersCheck", "N", psUseINIFile)			'Durch Funktion Check...(0) wird jews eingegebn Wert überprüft
         bUseTranslation = INI_ReadBoolValue("Arbeitsplatz", "UseTranslation", "Y", psUseINIFile)			'Durch Funktion Check...(0) wird jews eingegebn Wert überprüft
-        iDebugLevel = CInt(INI_ReadValue("Arbeitsplatz", "DebugLevel", CStr(2), psUseINIFile))
+        iDebugLevel = CInt(INI_ReadValue("Arbeitsplatz", "DebugLevel", CStr(ciDebuglevel), psUseINIFile))
         bErrorLog = INI_ReadBoolValue("Arbeitsplatz", "ErrorLog", "Y", psUseINIFile)			'Durch Funktion Check...(0) wird jews eingegebn Wert überprüft
-        iWaitForView = CInt(INI_ReadValue("Arbeitsplatz", "WaitForView", CStr(3000), psUseINIFile))
-        iWaitForExplorers = CInt(INI_ReadValue("Arbeitsplatz", "WaitForExplorers", CStr(3000), psUseINIFile))
+        iWaitForView = CInt(INI_ReadValue("Arbeitsplatz", "WaitForView", CStr(ciWaitForView), psUseINIFile))
+        iWaitForExplorers = CInt(INI_ReadValue("Arbeitsplatz", "WaitForExplorers", CStr(ciWaitForExplorers), psUseINIFile))
 
     End Sub
 
