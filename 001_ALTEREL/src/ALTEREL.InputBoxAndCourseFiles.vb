@@ -89,7 +89,7 @@ Partial Public Class ALTEREL
    CAD44InputBox = 0
    ' Only button sets 0 and 1 are accepted. Other sets show an error and return 0 after the dialog
    ' has already been built.
-   If piButtons <> 0 And piButtons <> 1 Then
+   If piButtons <> ciCAD44MessagButtonOK And piButtons <> ciCAD44MessagButtonOKCancel Then
      CAD44MessageBox("Wrong button combination for CAD44InputBox", 0, 0, "center", "center", 0, 0, "center", 0, "", "", "", -1, "")
      Exit Function
    End If
@@ -100,8 +100,8 @@ Partial Public Class ALTEREL
      psInput = oInputBox.InputTextBox.Text.Trim
      ' Empty input confirmed with result 1 reopens the dialog. If the follow-up message box
      ' returns 2, the dialog is abandoned and 2 is returned.
-     If areEqual(psInput, "") And Not pbEmptyInputAllowed And oInputBox.iResult = 1 Then
-       If CAD44MessageBox(GetText("No_Empty_Input", "Eine Eingabe ist erforderlich", "", "", ""), 1) = 2 Then Return 2
+     If areEqual(psInput, "") And Not pbEmptyInputAllowed And oInputBox.iResult = ciCAD44InputOK Then
+       If CAD44MessageBox(GetText("No_Empty_Input", "Eine Eingabe ist erforderlich", "", "", ""), ciCAD44MessagButtonOKCancel) = 2 Then Return ciCAD44InputCancel
      Else
        bExit = True
      End If
@@ -662,7 +662,7 @@ Partial Public Class ALTEREL
  Public Function DeleteFileToOverwrite(ByVal psFile As String) As Boolean
    Dim iResponse As Integer
    If Not My.Computer.FileSystem.FileExists(psFile) Then Return True
-   iResponse = CAD44MessageBox(GetText("Delete_File_To_Overwrite", "Die Datei" & vbCrLf & vbCrLf & psFile & vbCrLf & vbCrLf & "existiert bereits, soll sie überschrieben werden?", psFile, "", ""), 4)
+   iResponse = CAD44MessageBox(GetText("Delete_File_To_Overwrite", "Die Datei" & vbCrLf & vbCrLf & psFile & vbCrLf & vbCrLf & "existiert bereits, soll sie überschrieben werden?", psFile, "", ""), ciCAD44MessagButtonOKYesNo)
    ' Any answer other than 1 keeps the file and returns False. True means no file is in the way.
    If iResponse = 1 Then
      Try
