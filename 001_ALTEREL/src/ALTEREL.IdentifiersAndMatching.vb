@@ -498,10 +498,9 @@ Partial Public Class ALTEREL
     Public Function ReplaceFirstname(psToHandle As String, Optional psReplacement As String = "") As String
         If isEmpty(sFirstName) Then Return psToHandle
 
-        Dim sNewName As String = psToHandle
         ' String.Replace is case-sensitive, so only a lower-case "_firstname" matches. psToHandle
         ' must be lower case to match.
-        Return sNewName.Replace("_" + sFirstName.ToLower(), psReplacement)
+        Return psToHandle.Replace("_" + sFirstName.ToLower(), psReplacement)
     End Function
 
     ' ########################################################################################################

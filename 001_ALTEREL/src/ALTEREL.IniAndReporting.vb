@@ -19,8 +19,7 @@ Partial Public Class ALTEREL
         Dim returnSize As Integer = GetPrivateProfileSectionNames(nullPointer, 131072, inipath)
         Dim ini_valueTMP As String = Runtime.InteropServices.Marshal.PtrToStringAnsi(nullPointer, returnSize)
         Runtime.InteropServices.Marshal.FreeHGlobal(nullPointer)
-        Dim ausgabe As String() = Split(ini_valueTMP, vbNullChar)
-        Return ausgabe
+        Return Split(ini_valueTMP, vbNullChar)
     End Function
     Public WithEvents UpDownLoader As Net.WebClient
 
@@ -84,10 +83,8 @@ Partial Public Class ALTEREL
     End Function
     Public Function INI_ReadValueParameter(sSection As String, sKey As String, iParameter As Integer, psDefault As String, sFile As String) As String
         Dim strWert As String
-        Dim sIniValue As String
         strWert = INI_ReadValue(sSection, sKey, psDefault, sFile)
-        sIniValue = GetIniParameter(strWert, iParameter, "")
-        Return sIniValue
+        Return GetIniParameter(strWert, iParameter, "")
     End Function
     Public Function INI_WriteValue(sSection As String, sKey As String, sValue As String, sFile As String) As Boolean
         Return WritePrivateProfileString(sSection, sKey, sValue, sFile)

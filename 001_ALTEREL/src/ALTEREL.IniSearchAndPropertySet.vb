@@ -331,12 +331,8 @@ Partial Public Class ALTEREL
     End Function
 
     Private Function GetOffSet(ByVal poConstraint As Object) As String
-        Dim sResult As String
-
         ' The leading ":" lets the offset be appended directly to a constraint name.
-        sResult = ":" & ReduceExpression(poConstraint.Offset.Expression)
-
-        Return sResult
+        Return ":" & ReduceExpression(poConstraint.Offset.Expression)
     End Function
 
 End Class
