@@ -43,7 +43,7 @@ Partial Public Class ALTEREL
                 ' Levels are cumulative: a certificate at level 3 with five levels gives False,
                 ' False, True, True, True for j = 0 to 4, so every level from the certificate
                 ' level upward is enabled.
-                abCertificateLevels(i, j) = j + 1 >= Int(iCertificateLevel)
+                abCertificateLevels(i, j) = j + 1 >= iCertificateLevel
             Next
         Next
 
