@@ -19,7 +19,7 @@ Partial Public Class ALTEREL
     ''' </summary>
     Public Sub New(ByVal pasArgs As System.Collections.ObjectModel.ReadOnlyCollection(Of String), ByVal psCaller As String)
 
-        ' 1. Aufrufer
+        ' Aufrufer
         sCAD44Program = psCaller
         bCallerIsAddin = False
         If pasArgs IsNot Nothing Then
@@ -28,10 +28,10 @@ Partial Public Class ALTEREL
             Next
         End If
 
-        ' 2. Vorgaben aus den Konstanten
+        ' Vorgaben aus den Konstanten
         SetDefaults()
 
-        ' 3. allgemeine INI-Datei suchen
+        ' Allgemeine INI-Datei suchen
         If Not IniFileFound(sGeneralIniFile, csCAD44GIni, csCAD44RegGeneralIniFile) Then
             WriteErrorLogEntry("N", "NoGeneralIni", "Start")
             CAD44MessageBox(GetText("No_General_Ini", "Die allgemeine INI-Datei (ALTEREL.ini) wurde nicht gefunden.%Paragraph%Bitte einen Betreuer rufen."), 0, 0, "center", "center", 0, 0, "center", 0, "", "", "", -1, "")
@@ -40,7 +40,7 @@ Partial Public Class ALTEREL
             Exit Sub
         End If
 
-        ' 4. allgemeine INI lesen; die Platzhalter zuerst, weil GetGroupDirectory sie anwendet
+        ' Allgemeine INI lesen; die Platzhalter zuerst, weil GetGroupDirectory sie anwendet
         sReplaceStringClass = ReadPlaceholder("Klasse")
         sReplaceStringGroup = ReadPlaceholder("Gruppe")
         sReplaceStringFirstName = ReadPlaceholder("Vorname")
@@ -52,7 +52,7 @@ Partial Public Class ALTEREL
         ReadWorkPlace(sGeneralIniFile)
         sCAD44ErrorLogfile = sCompleteHomePathService & sCAD44Program & csLOGExtension   'Protokoll im Service-Ordner des Teilnehmers
 
-        ' 5. Listen aus der allgemeinen INI (ReadUserIniFile braucht asProjects, asProjectNames und asCertificates)
+        ' Listen aus der allgemeinen INI (ReadUserIniFile braucht asProjects, asProjectNames und asCertificates)
         FillMultiDimArray("Projekte", asProjects, 11)
         ReDim asProjectNames(asProjects.GetUpperBound(0) + 1)    'letzter Platz: Admin-Projekt
         FillArray("Testate", asCertificates)
@@ -69,14 +69,14 @@ Partial Public Class ALTEREL
         FillArray("Statistik-Eigenschaften", asCAD44PropertySetItems)
         FillArray("ALTEREL-Dateien", asCAD44Files)
 
-        ' 6. Teilnehmer-INI
+        ' Teilnehmer-INI
         ReadUserIniFile()
 
-        ' 7. Netzlaufwerke (INI, Registry, net use, subst); erst jetzt ist die Teilnehmer-INI bekannt, deren [Netzwerkpfade] vorgehen
+        ' Netzlaufwerke (INI, Registry, net use, subst); erst jetzt ist die Teilnehmer-INI bekannt, deren [Netzwerkpfade] vorgehen
         FillNetworkMapping()
         If Not bInitOK Then bBralaNoIsInactive = True
 
-        ' 8. Admin-Modus
+        ' Admin-Modus
         bAdminMode = isAdminMode(True)
 
     End Sub
