@@ -23,7 +23,7 @@ Partial Public Class ALTEREL
         ' 0 opens the default mail client, 1 sends by SMTP, 3 writes an .eml file; any other value
         ' does nothing and returns True.
         Select Case piMailType
-            Case 0
+            Case ciStandardMailer
 
                 ' CrLf becomes Lf first, so that no stray CR is left in front of a %0A
                 ' (csMailLineFeed).
@@ -49,7 +49,7 @@ Partial Public Class ALTEREL
                     ErrorMessage(boValueReturned, csErrorOccurred, "")
                 End Try
 
-            Case 1
+            Case ciCAD44Mailer
                 Dim oMailMessage As New System.Net.Mail.MailMessage()
 
                 Dim psProtocol As String = ""
